@@ -506,6 +506,8 @@ Partial Public Class mFrmBK0713F
             '
             .ShowDialog()
             '
+            ' Mono ignores Close on a disabled form, so this form is enabled before it closes.
+            Me.Enabled = True
             Me.Close()
         End With
     End Sub

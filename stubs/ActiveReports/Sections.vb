@@ -1,0 +1,100 @@
+' このファイルは DataDynamics ActiveReports 帳票レンダラーの素朴な代替（スタンドイン）です。
+' 本プログラム（RptBK0713F_Out / mFrmRptPrint）の呼び出し側だけを見て書いたもので、製品そのものではありません。
+' (A plain stand-in for the DataDynamics ActiveReports report renderer, written for this program from its callers.)
+Option Strict Off
+Option Explicit On
+
+Namespace DataDynamics.ActiveReports
+
+    '====================================================================
+    ' セクション（高さはインチ）
+    '====================================================================
+    Public MustInherit Class Section
+        Public Property Name As String = ""
+        Public Property Height As Single
+        Public Property Visible As Boolean = True
+        ''' <summary>Transparent なら塗らない。</summary>
+        Public Property BackColor As Color = Color.Transparent
+        Public ReadOnly Property Controls As New ControlCollection
+
+        ''' <summary>値を入れた後、描く前に起きる。</summary>
+        Public Event Format As EventHandler
+
+        Friend mrpt As ActiveReport
+
+        Friend Sub subRaiseFormat()
+            RaiseEvent Format(Me, EventArgs.Empty)
+        End Sub
+    End Class
+
+    Public Class PageHeader
+        Inherits Section
+    End Class
+
+    Public Class PageFooter
+        Inherits Section
+    End Class
+
+    ''' <summary>DataField の値が変わるとグループが切り替わる。</summary>
+    Public Class GroupHeader
+        Inherits Section
+        Public Property DataField As String = ""
+        ''' <summary>True ならグループごとに新しいページから始める。</summary>
+        Public Property NewPage As Boolean
+        ''' <summary>True ならグループがページをまたぐとき、次のページの頭にも同じヘッダーを描く。</summary>
+        Public Property RepeatOnPage As Boolean
+    End Class
+
+    ''' <summary>対になるヘッダーは入れ子の順（最後のヘッダーに最初のフッター）。</summary>
+    Public Class GroupFooter
+        Inherits Section
+    End Class
+
+    Public Class Detail
+        Inherits Section
+
+        ''' <summary>しおりを文書に残す（"\" は階層の区切り）。</summary>
+        Public Sub AddBookmark(ByVal strText As String)
+            If mrpt IsNot Nothing Then mrpt.Document.Bookmarks.Add(strText)
+        End Sub
+    End Class
+
+    Public Class Sections
+        Implements IEnumerable(Of Section)
+
+        Private ReadOnly mlst As New List(Of Section)
+
+        ''' <summary>名前で引く。無ければ Nothing。</summary>
+        Default Public ReadOnly Property Item(ByVal strName As String) As Section
+            Get
+                For Each sec As Section In mlst
+                    If String.Equals(sec.Name, strName, StringComparison.OrdinalIgnoreCase) Then Return sec
+                Next
+                Return Nothing
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return mlst.Count
+            End Get
+        End Property
+
+        Friend Sub Add(ByVal sec As Section)
+            mlst.Add(sec)
+        End Sub
+
+        Friend Sub Clear()
+            mlst.Clear()
+        End Sub
+
+        Public Function GetEnumerator() As IEnumerator(Of Section) Implements IEnumerable(Of Section).GetEnumerator
+            Return mlst.GetEnumerator()
+        End Function
+
+        Private Function GetEnumerator1() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
+            Return mlst.GetEnumerator()
+        End Function
+    End Class
+
+End Namespace
