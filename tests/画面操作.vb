@@ -133,4 +133,19 @@ Public Module 画面操作
         GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic) _
             .Invoke(f, New Object() {New KeyEventArgs(keyData)})
     End Sub
+
+    ''' <summary>標準ダイアログ（保存・印刷）が出ていれば、ファイル名を入れてボタンを押す</summary>
+    Public Function ダイアログ(ByVal strButton As String, Optional ByVal strFile As String = Nothing) As 手順
+        Return Function()
+                   Dim f As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().FullName.StartsWith("System.Windows.Forms.CommonDialog"))
+                   If f Is Nothing Then Return False
+                   sub後で実行(f, Sub()
+                                       If strFile IsNot Nothing Then
+                                           f.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
+                                       End If
+                                       f.Controls.OfType(Of Button)().First(Function(b) b.Text = strButton).PerformClick()
+                                   End Sub)
+                   Return True
+               End Function
+    End Function
 End Module
