@@ -330,7 +330,7 @@ Public Class RptBK0713F_Out
 
         If gintRbnFlag1 = 1 Then
             Me.GrpFSUB.Visible = True
-        ElseIf gintRbnFlag1 = 1 Then
+        ElseIf gintRbnFlag2 = 1 Then
             Me.GrpFSUB.Visible = False
         End If
 
