@@ -90,33 +90,7 @@ Namespace DataDynamics.ActiveReports
 
     ''' <summary>セクションのコントロール。レイアウトファイルの順に並ぶ。</summary>
     Public Class ControlCollection
-        Implements IEnumerable(Of ARControl)
-
-        Private ReadOnly mlst As New List(Of ARControl)
-
-        Default Public ReadOnly Property Item(ByVal intIndex As Integer) As ARControl
-            Get
-                Return mlst(intIndex)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mlst.Count
-            End Get
-        End Property
-
-        Friend Sub Add(ByVal ctl As ARControl)
-            mlst.Add(ctl)
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator(Of ARControl) Implements IEnumerable(Of ARControl).GetEnumerator
-            Return mlst.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-            Return mlst.GetEnumerator()
-        End Function
+        Inherits List(Of ARControl)
     End Class
 
     '====================================================================

@@ -229,37 +229,7 @@ Namespace DataDynamics.ActiveReports.Document
     End Class
 
     Public Class Pages
-        Implements IEnumerable(Of Page)
-
-        Private ReadOnly mlst As New List(Of Page)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mlst.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal intIndex As Integer) As Page
-            Get
-                Return mlst(intIndex)
-            End Get
-        End Property
-
-        Friend Sub Add(ByVal pg As Page)
-            mlst.Add(pg)
-        End Sub
-
-        Friend Sub Clear()
-            mlst.Clear()
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator(Of Page) Implements IEnumerable(Of Page).GetEnumerator
-            Return mlst.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-            Return mlst.GetEnumerator()
-        End Function
+        Inherits List(Of Page)
     End Class
 
     '====================================================================

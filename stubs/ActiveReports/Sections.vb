@@ -60,41 +60,14 @@ Namespace DataDynamics.ActiveReports
     End Class
 
     Public Class Sections
-        Implements IEnumerable(Of Section)
-
-        Private ReadOnly mlst As New List(Of Section)
+        Inherits List(Of Section)
 
         ''' <summary>名前で引く。無ければ Nothing。</summary>
-        Default Public ReadOnly Property Item(ByVal strName As String) As Section
+        Default Public Overloads ReadOnly Property Item(ByVal strName As String) As Section
             Get
-                For Each sec As Section In mlst
-                    If String.Equals(sec.Name, strName, StringComparison.OrdinalIgnoreCase) Then Return sec
-                Next
-                Return Nothing
+                Return Me.FirstOrDefault(Function(sec) String.Equals(sec.Name, strName, StringComparison.OrdinalIgnoreCase))
             End Get
         End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mlst.Count
-            End Get
-        End Property
-
-        Friend Sub Add(ByVal sec As Section)
-            mlst.Add(sec)
-        End Sub
-
-        Friend Sub Clear()
-            mlst.Clear()
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator(Of Section) Implements IEnumerable(Of Section).GetEnumerator
-            Return mlst.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-            Return mlst.GetEnumerator()
-        End Function
     End Class
 
 End Namespace

@@ -32,47 +32,25 @@ Namespace DataDynamics.ActiveReports.Toolbar
 
     ''' <summary>ツールバーのボタンの並び。Insert の位置は 0～Count に収める（末尾より先なら末尾に足す）。</summary>
     Public Class ToolCollection
-        Implements IEnumerable(Of Button)
-
-        Private ReadOnly mlst As New List(Of Button)
+        Inherits List(Of Button)
 
         ''' <summary>並びが変わったとき（Viewer がツールバーを作り直す）。</summary>
         Friend Event Changed As EventHandler
 
-        Default Public ReadOnly Property Item(ByVal intIndex As Integer) As Button
-            Get
-                Return mlst(intIndex)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mlst.Count
-            End Get
-        End Property
-
-        Public Sub Add(ByVal btn As Button)
-            mlst.Add(btn)
+        Public Shadows Sub Add(ByVal btn As Button)
+            MyBase.Add(btn)
             RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
 
-        Public Sub Insert(ByVal intIndex As Integer, ByVal btn As Button)
-            mlst.Insert(Math.Max(0, Math.Min(intIndex, mlst.Count)), btn)
+        Public Shadows Sub Insert(ByVal intIndex As Integer, ByVal btn As Button)
+            MyBase.Insert(Math.Max(0, Math.Min(intIndex, Count)), btn)
             RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
 
-        Public Sub RemoveAt(ByVal intIndex As Integer)
-            mlst.RemoveAt(intIndex)
+        Public Shadows Sub RemoveAt(ByVal intIndex As Integer)
+            MyBase.RemoveAt(intIndex)
             RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator(Of Button) Implements IEnumerable(Of Button).GetEnumerator
-            Return mlst.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-            Return mlst.GetEnumerator()
-        End Function
     End Class
 
 End Namespace
