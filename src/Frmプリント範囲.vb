@@ -147,9 +147,17 @@ Partial Public Class Frmプリント範囲
     End Sub
 
     Private Sub subActivate_Again()
+        Dim frm As Form
         If Me.IsDisposed OrElse Not Me.Visible OrElse Not Me.Enabled OrElse mblnClosing Then Exit Sub
-        If Form.ActiveForm IsNot Nothing AndAlso Form.ActiveForm IsNot Me AndAlso Form.ActiveForm.Modal Then Exit Sub
-        subDialog_After(Me.ActiveControl)
+        ' 他の画面（設定・パスワード・メッセージ等）がまだ開いているときは何もしない
+        For Each frm In Application.OpenForms
+            If frm IsNot Me AndAlso frm.Visible AndAlso frm.Modal Then Exit Sub
+        Next
+        If Me.ActiveControl IsNot Nothing AndAlso Me.ActiveControl.CanFocus Then
+            Me.ActiveControl.Focus()
+        Else
+            subFirst_Focus()
+        End If
     End Sub
 
     Private Sub Frmプリント範囲_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
@@ -212,17 +220,12 @@ Partial Public Class Frmプリント範囲
         Dim blnSel As Boolean
 
         For intI = 1 To mintItemMax
-            intFlag = 0
-            intX = 0
-            intY = 0
-            If intI <= gudt項目Data.GetUpperBound(0) Then
-                intFlag = gudt項目Data(intI).mintFlag
-                intX = gudt項目Data(intI).mintPosX
-                intY = gudt項目Data(intI).mintPosY
-            End If
+            intFlag = fncItem(intI).mintFlag
+            intX = fncItem(intI).mintPosX
+            intY = fncItem(intI).mintPosY
             blnSel = (intFlag = 10 OrElse intFlag = 11) AndAlso fncSel_Form(intI) IsNot Nothing
             blnShow = (intFlag = 1)
-            blnTo = blnShow AndAlso gudt項目Data(intI).mintToTxtFlag = 1
+            blnTo = blnShow AndAlso fncItem(intI).mintToTxtFlag = 1
 
             If blnShow OrElse blnSel Then mintBottom = Math.Max(mintBottom, intY + mintBoxHeight + 2)
 
