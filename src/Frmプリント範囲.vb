@@ -1032,22 +1032,6 @@ Partial Public Class Frmプリント範囲
         Return False
     End Function
 
-    ''' <summary>
-    ''' 日本語が表示できる書体（Windows は MS UI Gothic、Linux の Mono は IPA ゴシック）
-    ''' </summary>
-    Private Shared Function fncFont(ByVal sngSize As Single, ByVal style As FontStyle) As Font
-        If mstrFontName Is Nothing Then
-            mstrFontName = FontFamily.GenericSansSerif.Name
-            For Each strName As String In New String() {"MS UI Gothic", "IPAGothic", "IPAPGothic"}
-                If Array.Exists(FontFamily.Families, Function(f) String.Compare(f.Name, strName, True) = 0) Then
-                    mstrFontName = strName
-                    Exit For
-                End If
-            Next
-        End If
-        Return New Font(mstrFontName, sngSize, style)
-    End Function
-    Private Shared mstrFontName As String
 #End Region
 
 End Class

@@ -330,4 +330,22 @@ Public Module modBK0713F
         Return Math.Round(decData, 0, MidpointRounding.AwayFromZero)
     End Function
 
+    '***********************************************************************************
+    '*　@機能      : fncFont
+    '*　@戻り値    : 日本語が表示できる書体（Windows は MS UI Gothic、Linux の Mono は IPA ゴシック）
+    '***********************************************************************************
+    Friend Function fncFont(ByVal sngSize As Single, ByVal style As FontStyle) As Font
+        If mstrFontName Is Nothing Then
+            mstrFontName = FontFamily.GenericSansSerif.Name
+            For Each strName As String In New String() {"MS UI Gothic", "IPAGothic", "IPAPGothic"}
+                If Array.Exists(FontFamily.Families, Function(f) String.Compare(f.Name, strName, True) = 0) Then
+                    mstrFontName = strName
+                    Exit For
+                End If
+            Next
+        End If
+        Return New Font(mstrFontName, sngSize, style)
+    End Function
+    Private mstrFontName As String
+
 End Module
