@@ -148,4 +148,16 @@ Public Module 画面操作
                    Return True
                End Function
     End Function
+    ''' <summary>題名が strTitle の入力画面が出ていれば、テキストを入れて決定（AcceptButton）する</summary>
+    Public Function 入力画面(ByVal strTitle As String, ByVal strText As String) As 手順
+        Return Function()
+                   Dim f As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.Text = strTitle)
+                   If f Is Nothing Then Return False
+                   sub後で実行(f, Sub()
+                                       f.Controls.OfType(Of TextBox)().First().Text = strText
+                                       f.AcceptButton.PerformClick()
+                                   End Sub)
+                   Return True
+               End Function
+    End Function
 End Module
