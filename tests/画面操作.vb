@@ -31,6 +31,8 @@ Public Module 画面操作
             Sub()
                 Try
                     subGlobals_Reset()
+                    Dim frm範囲 As Frmプリント範囲 = gFrmプリント範囲
+                    Dim frm集計 As Form = gFrm集計明細
                     Dim tmr As New System.Windows.Forms.Timer With {.Interval = 100}
                     Dim dteLimit As Date = Now.AddSeconds(90)
                     AddHandler tmr.Tick,
@@ -46,6 +48,10 @@ Public Module 画面操作
                     tmr.Start()
                     Application.Run(New mFrmBK0713F)
                     tmr.Stop()
+                    ' 同じプロセスで何度も動かすので、閉じた画面はここで破棄する（終了時の後始末で Mono が止まらないように）
+                    For Each frm As Form In frm範囲.OwnedForms.Concat({frm範囲, frm集計}).ToList()
+                        frm.Dispose()
+                    Next
                 Catch ex As Exception
                     If mobjErr Is Nothing Then mobjErr = ex
                 End Try
@@ -159,5 +165,10 @@ Public Module 画面操作
                                    End Sub)
                    Return True
                End Function
+    End Function
+
+    ''' <summary>条件が整うまで待つ（操作はしない）</summary>
+    Public Function 待つ(ByVal cond As Func(Of Boolean)) As 手順
+        Return Function() cond()
     End Function
 End Module

@@ -55,6 +55,8 @@ Public Class 範囲画面Test
     Public Sub キー_押せないキーは無視しF3で初期値に戻しShiftF1で担当者を変える()
         Dim lstOut As New List(Of Integer)
         Dim lst As New List(Of String)
+        Dim str初期設定 As String = IO.Path.Combine(実行フォルダ, "INI", "初期設定.xml")
+        Dim byt初期設定() As Byte = IO.File.ReadAllBytes(str初期設定)
         起動(範囲画面(Sub(f)
                       AddHandler f.Frmプリント範囲_Out, Sub(n) lstOut.Add(n)
                       f.txt店舗From.Focus()
@@ -78,6 +80,7 @@ Public Class 範囲画面Test
                       lst.Add(f.glngIni担当者 & "," & f.CntHP.mcntHP_NAME(8))
                       キー(f, Keys.F1)
                   End Sub))
+        IO.File.WriteAllBytes(str初期設定, byt初期設定)
         Assert.Equal({3, 13, 13, 1}, lstOut)
         Assert.Equal({"txt店舗To", "99999,0,True", "123,00123", "123,00123"}, lst)
     End Sub
