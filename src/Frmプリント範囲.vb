@@ -107,13 +107,6 @@ Partial Public Class Frmプリント範囲
     '*　@機能説明  : 画面定義から入力項目・チェック・ラジオを配置する
     '***********************************************************************************
     Private Sub Frmプリント範囲_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
-        ' 呼出し元が配列を渡していないときは共通の画面定義を使う
-        If gudt項目Data Is Nothing Then gudt項目Data = modBK0713F.gudt項目Data
-        If gudtチェックボックス項目Data Is Nothing Then gudtチェックボックス項目Data = modBK0713F.gudtチェックボックス項目Data
-        If gudtラジオボックス項目Data Is Nothing Then gudtラジオボックス項目Data = modBK0713F.gudtラジオボックス項目Data
-        If gudtCommandData Is Nothing Then gudtCommandData = modBK0713F.gudtCommandData
-        If gobjCommDB Is Nothing Then gobjCommDB = modBK0713F.gobjCommDB
-
         glngIni担当者 = modBK0713F.glngIni担当者
         lbl会社名称.Text = gstrIni名称
         lbl会社名称.Visible = True

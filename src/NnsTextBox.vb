@@ -25,7 +25,6 @@ Namespace NnsTextBox
         '==================================================================
         ' 内部項目
         '==================================================================
-        Private Const WM_PASTE As Integer = &H302
         Private Shared ReadOnly mencShift_JIS As Encoding = Encoding.GetEncoding("Shift_JIS")
 
         ' 利用者の入力で制限を超えたときに戻す直前の値
@@ -76,42 +75,6 @@ Namespace NnsTextBox
         End Function
 
         '***********************************************************************************
-        '*　@機能      : fncFitText
-        '*　@戻り値    : 今の値に足しても NnsMaxByte を超えない strIns の先頭部分
-        '***********************************************************************************
-        Private Function fncFitText(ByVal strIns As String) As String
-            Dim intLen As Integer
-            If NnsMaxByte <= 0 Then Return strIns
-            For intLen = strIns.Length To 0 Step -1
-                If fncByteCount(fncInsertText(strIns.Substring(0, intLen))) <= NnsMaxByte Then
-                    Return strIns.Substring(0, intLen)
-                End If
-            Next
-            Return ""
-        End Function
-
-        '***********************************************************************************
-        '*　@機能      : subPaste
-        '*　@機能説明  : クリップボードの文字列を、入る分だけ（1 行目のみ）貼り付ける
-        '***********************************************************************************
-        Private Sub subPaste()
-            Dim strClip As String = ""
-            Dim intPos As Integer
-            If Me.ReadOnly OrElse Not Me.Enabled Then Exit Sub
-            Try
-                If Clipboard.ContainsText() Then strClip = Clipboard.GetText()
-            Catch ex As Exception
-                strClip = ""
-            End Try
-            intPos = strClip.IndexOfAny(New Char() {ControlChars.Cr, ControlChars.Lf})
-            If intPos >= 0 Then strClip = strClip.Substring(0, intPos)
-            strClip = fncFitText(strClip)
-            If strClip.Length > 0 Then
-                Me.SelectedText = strClip
-            End If
-        End Sub
-
-        '***********************************************************************************
         '*　@機能      : OnKeyPress
         '*　@機能説明  : 入力した文字で上限を超えるときは受け付けない
         '***********************************************************************************
@@ -126,34 +89,8 @@ Namespace NnsTextBox
         End Sub
 
         '***********************************************************************************
-        '*　@機能      : ProcessCmdKey
-        '*　@機能説明  : Ctrl+V・Shift+Insert の貼付けを入る分だけにする
-        '***********************************************************************************
-        Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
-            If NnsMaxByte > 0 Then
-                If keyData = (Keys.Control Or Keys.V) OrElse keyData = (Keys.Shift Or Keys.Insert) Then
-                    subPaste()
-                    Return True
-                End If
-            End If
-            Return MyBase.ProcessCmdKey(msg, keyData)
-        End Function
-
-        '***********************************************************************************
-        '*　@機能      : WndProc
-        '*　@機能説明  : WM_PASTE（右クリックメニュー等）も入る分だけにする
-        '***********************************************************************************
-        Protected Overrides Sub WndProc(ByRef m As Message)
-            If m.Msg = WM_PASTE AndAlso NnsMaxByte > 0 Then
-                subPaste()
-                Exit Sub
-            End If
-            MyBase.WndProc(m)
-        End Sub
-
-        '***********************************************************************************
         '*　@機能      : OnTextChanged
-        '*　@機能説明  : 上の経路を通らない利用者の入力（メニューの貼付け等）で上限を超えたら直前の値に戻す
+        '*　@機能説明  : 貼付け等の利用者の入力で上限を超えたら直前の値に戻す
         '***********************************************************************************
         Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
             If mblnRestore Then Exit Sub
