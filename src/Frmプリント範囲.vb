@@ -66,7 +66,6 @@ Partial Public Class Frmプリント範囲
     Private mlblItem(mintItemMax) As Label                      '見出し
     Private mlblKara(mintItemMax) As Label                      '「～」
     Private mbtnSel(mintItemMax) As Button                      '選択ボタン（Flag 10/11）
-    Private mlblSel(mintItemMax) As Label                       '選択件数
     Private mstrInitFrom(mintItemMax) As String                 'From の初期値
     Private mstrInitTo(mintItemMax) As String                   'To の初期値
 
@@ -276,16 +275,6 @@ Partial Public Class Frmプリント範囲
                 End With
                 AddHandler mbtnSel(intI).Click, AddressOf subSel_Click
                 Me.Controls.Add(mbtnSel(intI))
-
-                mlblSel(intI) = New Label
-                With mlblSel(intI)
-                    .AutoSize = False
-                    .Location = New Point(intX + 88, intY)
-                    .Size = New Size(200, mintBoxHeight)
-                    .TextAlign = ContentAlignment.MiddleLeft
-                End With
-                Me.Controls.Add(mlblSel(intI))
-                subSel_Disp(intI)
             End If
         Next
     End Sub
@@ -450,54 +439,8 @@ Partial Public Class Frmプリント範囲
     Private Sub subSel_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim intI As Integer = CInt(CType(sender, Control).Tag)
         fncSel_Form(intI).ShowDialog(Me)
-        subSel_Disp(intI)
         subDialog_After(CType(sender, Control))
     End Sub
-
-    '***********************************************************************************
-    '*　@機能      : subSel_Disp
-    '*　@機能説明  : 選択ボタンの横に選んだ件数を出す
-    '***********************************************************************************
-    Private Sub subSel_Disp(ByVal intI As Integer)
-        Dim intMax As Integer
-        Dim intCnt As Integer = 0
-        Dim intK As Integer
-        Select Case intI
-            Case 1
-                intMax = gFrm店舗選択.mintTenpo_Max
-                For intK = 0 To intMax - 1
-                    If gFrm店舗選択.mudtTENPO_SET(intK).blnTSEL Then intCnt += 1
-                Next
-            Case 6
-                intMax = gFrm部門選択.mintBumon_Max
-                For intK = 0 To intMax - 1
-                    If gFrm部門選択.mudtBUMON_SET(intK).blnBSEL Then intCnt += 1
-                Next
-            Case 7
-                intCnt = fncSel_Count(gFrm仕入選択.mudtSiire_SET, gFrm仕入選択.mintSiire_Max)
-            Case 8
-                intCnt = fncSel_Count(gFrmメーカー選択.mudtmaker_SET, gFrmメーカー選択.mintmaker_Max)
-            Case 19
-                intCnt = fncSel_Count(gFrm季節選択.mudtKISETU_SET, gFrm季節選択.mintKisetu_Max)
-        End Select
-        If mlblSel(intI) Is Nothing Then Exit Sub
-        If intCnt = 0 Then
-            mlblSel(intI).Text = "（未選択）"
-            mlblSel(intI).ForeColor = Color.Red
-        Else
-            mlblSel(intI).Text = "（" & intCnt & " 件選択）"
-            mlblSel(intI).ForeColor = Color.Navy
-        End If
-    End Sub
-
-    Private Function fncSel_Count(ByVal udtSet() As udtSEL_SET, ByVal intMax As Integer) As Integer
-        Dim intK As Integer
-        Dim intCnt As Integer = 0
-        For intK = 0 To intMax - 1
-            If udtSet(intK).blnSEL Then intCnt += 1
-        Next
-        Return intCnt
-    End Function
 #End Region
 
 #Region "入力項目のイベント"
@@ -1016,10 +959,6 @@ Partial Public Class Frmプリント範囲
             Select Case intN
                 Case 1 : Return .mblnchkNm1_Chk
                 Case 2 : Return .mblnchkNm2_Chk
-                Case 3 : Return .mblnchkNm3_Chk
-                Case 4 : Return .mblnchkNm4_Chk
-                Case 5 : Return .mblnchkNm5_Chk
-                Case 6 : Return .mblnchkNm6_Chk
             End Select
         End With
         Return False

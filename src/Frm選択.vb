@@ -50,10 +50,7 @@ Public Class Frm選択
     Private WithEvents clbList As CheckedListBox
     Private WithEvents btnOK As Button
     Private WithEvents btnCancel As Button
-    Private WithEvents btnAll As Button
-    Private WithEvents btnClear As Button
     Private lblTitle As Label
-    Private lblCount As Label
 
     '***********************************************************************************
     '*　@機能      : New
@@ -66,10 +63,7 @@ Public Class Frm選択
         clbList = New CheckedListBox
         btnOK = New Button
         btnCancel = New Button
-        btnAll = New Button
-        btnClear = New Button
         lblTitle = New Label
-        lblCount = New Label
 
         Me.SuspendLayout()
         Me.Font = fncFont(10.5!, FontStyle.Regular)
@@ -88,25 +82,6 @@ Public Class Frm選択
             .IntegralHeight = False
             .TabIndex = 0
         End With
-        With lblCount
-            .AutoSize = False
-            .Location = New Point(12, 382)
-            .Size = New Size(200, 22)
-            .TextAlign = ContentAlignment.MiddleLeft
-            .Text = ""
-        End With
-        With btnAll
-            .Location = New Point(220, 380)
-            .Size = New Size(90, 26)
-            .Text = "全選択"
-            .TabIndex = 1
-        End With
-        With btnClear
-            .Location = New Point(318, 380)
-            .Size = New Size(90, 26)
-            .Text = "全解除"
-            .TabIndex = 2
-        End With
         With btnOK
             .Location = New Point(220, 416)
             .Size = New Size(90, 30)
@@ -122,9 +97,6 @@ Public Class Frm選択
 
         Me.Controls.Add(lblTitle)
         Me.Controls.Add(clbList)
-        Me.Controls.Add(lblCount)
-        Me.Controls.Add(btnAll)
-        Me.Controls.Add(btnClear)
         Me.Controls.Add(btnOK)
         Me.Controls.Add(btnCancel)
         Me.AcceptButton = btnOK
@@ -207,19 +179,6 @@ Public Class Frm選択
         Finally
             clbList.EndUpdate()
         End Try
-        subCount_Disp()
-    End Sub
-
-    Private Sub subCount_Disp()
-        lblCount.Text = "選択 " & clbList.CheckedIndices.Count & " / " & clbList.Items.Count & " 件"
-    End Sub
-
-    Private Sub subCheck_All(ByVal blnChk As Boolean)
-        Dim intI As Integer
-        For intI = 0 To clbList.Items.Count - 1
-            clbList.SetItemChecked(intI, blnChk)
-        Next
-        subCount_Disp()
     End Sub
 
     '==================================================================
@@ -241,20 +200,6 @@ Public Class Frm選択
     Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click
         Me.DialogResult = DialogResult.Cancel
     End Sub
-
-    Private Sub btnAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnAll.Click
-        subCheck_All(True)
-    End Sub
-
-    Private Sub btnClear_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnClear.Click
-        subCheck_All(False)
-    End Sub
-
-    Private Sub clbList_ItemCheck(ByVal sender As Object, ByVal e As ItemCheckEventArgs) Handles clbList.ItemCheck
-        ' ItemCheck はチェックが変わる前に来るので、描き直しの後で数え直す
-        Me.BeginInvoke(New MethodInvoker(AddressOf subCount_Disp))
-    End Sub
-
 
 End Class
 

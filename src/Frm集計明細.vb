@@ -186,8 +186,6 @@ Public Class Frm集計明細
     Public Sub subPara_new()
         Dim intI As Integer
 
-        gintDataTableNo = 1
-        gintBaraType = 1
         gintTanaDate = 0
         For intI = 0 To gParaヒント.GetUpperBound(0)
             gParaヒント(intI).strHinto = ""

@@ -165,10 +165,6 @@ Public Module modBK0713F
         Dim mstrchkNm8 As String
         Dim mblnchkNm1_Chk As Boolean
         Dim mblnchkNm2_Chk As Boolean
-        Dim mblnchkNm3_Chk As Boolean
-        Dim mblnchkNm4_Chk As Boolean
-        Dim mblnchkNm5_Chk As Boolean
-        Dim mblnchkNm6_Chk As Boolean
     End Structure
 
     Public Structure udt帳票ヘッダー項目Data

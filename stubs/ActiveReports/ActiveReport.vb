@@ -85,7 +85,6 @@ Namespace DataDynamics.ActiveReports
                 sec.Name = FncAtt(xelSec, "Name", "")
                 sec.Height = FncAttSng(xelSec, "Height", 0)
                 sec.Visible = FncAttBln(xelSec, "Visible", True)
-                sec.mrpt = Me
 
                 For Each xelCtl As XmlElement In xelSec.ChildNodes.OfType(Of XmlElement)()
                     sec.Controls.Add(FncLoadControl(xelCtl))
@@ -260,7 +259,7 @@ Namespace DataDynamics.ActiveReports
                 For Each ctl As ARControl In sec.Controls
                     Dim txt As TextBox = TryCast(ctl, TextBox)
                     If txt Is Nothing Then Continue For
-                    If txt.SummaryType <> SummaryType.SubTotal AndAlso txt.SummaryType <> SummaryType.GrandTotal Then Continue For
+                    If txt.SummaryType <> SummaryType.SubTotal Then Continue For
                     txt.mdecSum = 0D
                     mlstSums.Add(txt)
                     ' 区切りのグループ：指定が無ければ、グループフッターに置いた欄はその対のヘッダー
@@ -438,7 +437,6 @@ Namespace DataDynamics.ActiveReports
                     opText.FontSize = If(tc.FontSize > 0, tc.FontSize, msngFontSize)
                     opText.Bold = tc.FontBold
                     opText.Alignment = tc.Alignment
-                    opText.ForeColor = tc.ForeColor
                     Dim txt As TextBox = TryCast(tc, TextBox)
                     If txt IsNot Nothing AndAlso txt.SummaryType = SummaryType.PageCount Then
                         opText.IsPageCount = True

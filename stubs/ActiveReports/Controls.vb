@@ -11,11 +11,10 @@ Namespace DataDynamics.ActiveReports
     '====================================================================
     ' 集計の種類・範囲・文字揃え
     '====================================================================
-    ''' <summary>集計の種類。SubTotal はグループごと、GrandTotal は帳票全体、PageCount はページ数。</summary>
+    ''' <summary>集計の種類。SubTotal はグループごと、PageCount はページ数。</summary>
     Public Enum SummaryType
         None = 0
         SubTotal = 1
-        GrandTotal = 2
         PageCount = 3
     End Enum
 
@@ -60,7 +59,6 @@ Namespace DataDynamics.ActiveReports
         ''' <summary>0 なら帳票の既定サイズ（ポイント）。</summary>
         Public Property FontSize As Single
         Public Property FontBold As Boolean
-        Public Property ForeColor As Color = Color.Black
     End Class
 
     Public Class Label
@@ -97,7 +95,6 @@ Namespace DataDynamics.ActiveReports
     ' Fields（FetchData が 1 件ずつ値を入れる）
     '====================================================================
     Public Class Field
-        Public Property Name As String = ""
         Public Property Value As Object
     End Class
 
@@ -106,7 +103,7 @@ Namespace DataDynamics.ActiveReports
 
         Public Sub Add(ByVal strName As String)
             If Not mdic.ContainsKey(strName) Then
-                mdic.Add(strName, New Field With {.Name = strName})
+                mdic.Add(strName, New Field)
             End If
         End Sub
 

@@ -67,7 +67,6 @@ Namespace DataDynamics.ActiveReports.Document
         Friend FontSize As Single = 9
         Friend Bold As Boolean
         Friend Alignment As DataDynamics.ActiveReports.TextAlignment
-        Friend ForeColor As Color = Color.Black
         ''' <summary>ページ数の欄（Run の最後に Text が決まる）。</summary>
         Friend IsPageCount As Boolean
         Friend PageCountGroup As String = ""
@@ -91,9 +90,7 @@ Namespace DataDynamics.ActiveReports.Document
                 Dim sngPad As Single = sngScale / 72.0!
                 Dim rc As New RectangleF(sngX0 + Rect.X * sngScale + sngPad, sngY0 + Rect.Y * sngScale,
                                          Rect.Width * sngScale - sngPad * 2, Rect.Height * sngScale)
-                Using br As New SolidBrush(ForeColor)
-                    g.DrawString(Text, fnt.GetFont(FontName, FontSize * sngScale / 72.0!, Bold), br, rc, sf)
-                End Using
+                g.DrawString(Text, fnt.GetFont(FontName, FontSize * sngScale / 72.0!, Bold), Brushes.Black, rc, sf)
             End Using
         End Sub
 
@@ -238,8 +235,6 @@ Namespace DataDynamics.ActiveReports.Document
     Public Class Document
         Public ReadOnly Property Pages As New Pages
         Public ReadOnly Property Printer As Printer
-        ''' <summary>Detail.AddBookmark で足されたしおり。</summary>
-        Public ReadOnly Property Bookmarks As New List(Of String)
 
         ''' <summary>Run がページを作り終えたとき（Viewer が描き直す）。</summary>
         Friend Event PagesChanged As EventHandler
@@ -250,7 +245,6 @@ Namespace DataDynamics.ActiveReports.Document
 
         Friend Sub subClear()
             Pages.Clear()
-            Bookmarks.Clear()
         End Sub
 
         Friend Sub subRaisePagesChanged()

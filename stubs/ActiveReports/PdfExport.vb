@@ -13,7 +13,6 @@ Namespace DataDynamics.ActiveReports.Export.Pdf
     ''' <summary>PDF の利用許可（値は PDF の /P のビット）。</summary>
     <Flags()>
     Public Enum PdfPermissions
-        None = 0
         AllowPrint = 4
         AllowModifyContents = 8
         AllowCopy = 16
@@ -39,7 +38,7 @@ Namespace DataDynamics.ActiveReports.Export.Pdf
             If doc Is Nothing Then Throw New ArgumentNullException("doc")
 
             Dim lstOffset As New List(Of Long)       ' オブジェクト番号 1 から
-            Dim intPages As Integer = Math.Max(1, doc.Pages.Count)
+            Dim intPages As Integer = doc.Pages.Count
             Dim intObjects As Integer = 2 + intPages * 3
 
             Using fs As New IO.FileStream(strFileName, IO.FileMode.Create, IO.FileAccess.Write)
@@ -65,29 +64,15 @@ Namespace DataDynamics.ActiveReports.Export.Pdf
                 ' ページごとに：ページ、描画命令、画像
                 For i As Integer = 0 To intPages - 1
                     Dim intPageObj As Integer = 3 + i * 3
-                    Dim sngW As Single = 11.69!, sngH As Single = 8.27!
+                    Dim pg As DataDynamics.ActiveReports.Document.Page = doc.Pages(i)
+                    Dim sngW As Single = pg.Width, sngH As Single = pg.Height
                     Dim bytJpeg() As Byte
                     Dim intPxW, intPxH As Integer
-                    If i < doc.Pages.Count Then
-                        Dim pg As DataDynamics.ActiveReports.Document.Page = doc.Pages(i)
-                        sngW = pg.Width
-                        sngH = pg.Height
-                        Using bmp As Bitmap = pg.ToBitmap(msngDpi)
-                            intPxW = bmp.Width
-                            intPxH = bmp.Height
-                            bytJpeg = FncJpeg(bmp)
-                        End Using
-                    Else
-                        ' ページの無い文書は白紙 1 枚
-                        Using bmp As New Bitmap(CInt(sngW * 10), CInt(sngH * 10), PixelFormat.Format24bppRgb)
-                            Using g As Graphics = Graphics.FromImage(bmp)
-                                g.Clear(Color.White)
-                            End Using
-                            intPxW = bmp.Width
-                            intPxH = bmp.Height
-                            bytJpeg = FncJpeg(bmp)
-                        End Using
-                    End If
+                    Using bmp As Bitmap = pg.ToBitmap(msngDpi)
+                        intPxW = bmp.Width
+                        intPxH = bmp.Height
+                        bytJpeg = FncJpeg(bmp)
+                    End Using
 
                     Dim strW As String = FncNum(sngW * 72)
                     Dim strH As String = FncNum(sngH * 72)

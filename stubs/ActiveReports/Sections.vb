@@ -20,8 +20,6 @@ Namespace DataDynamics.ActiveReports
         ''' <summary>値を入れた後、描く前に起きる。</summary>
         Public Event Format As EventHandler
 
-        Friend mrpt As ActiveReport
-
         Friend Sub subRaiseFormat()
             RaiseEvent Format(Me, EventArgs.Empty)
         End Sub
@@ -53,9 +51,8 @@ Namespace DataDynamics.ActiveReports
     Public Class Detail
         Inherits Section
 
-        ''' <summary>しおりを文書に残す（"\" は階層の区切り）。</summary>
+        ''' <summary>しおり（この代替は残さない）。</summary>
         Public Sub AddBookmark(ByVal strText As String)
-            If mrpt IsNot Nothing Then mrpt.Document.Bookmarks.Add(strText)
         End Sub
     End Class
 

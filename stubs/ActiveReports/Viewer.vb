@@ -71,7 +71,7 @@ Namespace DataDynamics.ActiveReports.Viewer
         End Property
     End Class
 
-    ''' <summary>目次の欄の設定（値は持つだけ。しおりは Document.Bookmarks にある）。</summary>
+    ''' <summary>目次の欄の設定（値は持つだけ）。</summary>
     Public Class TableOfContentsPane
         Public Property Text As String = ""
         Public Property Width As Integer = 200
@@ -108,9 +108,7 @@ Namespace DataDynamics.ActiveReports.Viewer
         ' 既定のボタンの Id
         Private Const TOOL_PREV As Integer = 1
         Private Const TOOL_NEXT As Integer = 2
-        Private Const TOOL_PRINT As Integer = 3
         Private Const TOOL_ZOOMIN As Integer = 4
-        Private Const TOOL_ZOOM100 As Integer = 5
         Private Const TOOL_ZOOMOUT As Integer = 6
         ' ページの周りの余白（ピクセル）
         Private Const GAP As Integer = 8
@@ -155,9 +153,9 @@ Namespace DataDynamics.ActiveReports.Viewer
             With Toolbar.Tools
                 .Add(New TB.Button With {.Caption = "前頁", .ToolTip = "前のページ", .ImageIndex = 0, .ButtonStyle = TB.ButtonStyle.TextAndIcon, .Id = TOOL_PREV})
                 .Add(New TB.Button With {.Caption = "次頁", .ToolTip = "次のページ", .ImageIndex = 2, .ButtonStyle = TB.ButtonStyle.TextAndIcon, .Id = TOOL_NEXT})
-                .Add(New TB.Button With {.Caption = "印刷", .ToolTip = "印刷", .ImageIndex = 1, .ButtonStyle = TB.ButtonStyle.TextAndIcon, .Id = TOOL_PRINT})
+                .Add(New TB.Button With {.Caption = "印刷", .ToolTip = "印刷", .ImageIndex = 1, .ButtonStyle = TB.ButtonStyle.TextAndIcon})
                 .Add(New TB.Button With {.Caption = "拡大", .ToolTip = "拡大", .ImageIndex = 3, .ButtonStyle = TB.ButtonStyle.TextAndIcon, .Id = TOOL_ZOOMIN})
-                .Add(New TB.Button With {.Caption = "等倍", .ToolTip = "実寸", .ImageIndex = 4, .ButtonStyle = TB.ButtonStyle.TextAndIcon, .Id = TOOL_ZOOM100})
+                .Add(New TB.Button With {.Caption = "等倍", .ToolTip = "実寸", .ImageIndex = 4, .ButtonStyle = TB.ButtonStyle.TextAndIcon})
                 .Add(New TB.Button With {.Caption = "縮小", .ToolTip = "縮小", .ImageIndex = 5, .ButtonStyle = TB.ButtonStyle.TextAndIcon, .Id = TOOL_ZOOMOUT})
             End With
             AddHandler Toolbar.Tools.Changed, Sub(s, e) subBuildToolStrip()
@@ -264,12 +262,8 @@ Namespace DataDynamics.ActiveReports.Viewer
                     If ReportViewer.CurrentPage > 0 Then ReportViewer.CurrentPage -= 1
                 Case TOOL_NEXT
                     If ReportViewer.CurrentPage < PageCount - 1 Then ReportViewer.CurrentPage += 1
-                Case TOOL_PRINT
-                    If mdoc IsNot Nothing Then mdoc.Print(True, True, False)
                 Case TOOL_ZOOMIN
                     ReportViewer.Zoom = ReportViewer.Zoom * 1.25!
-                Case TOOL_ZOOM100
-                    ReportViewer.Zoom = 1.0!
                 Case TOOL_ZOOMOUT
                     ReportViewer.Zoom = ReportViewer.Zoom / 1.25!
             End Select
