@@ -458,9 +458,13 @@ Public Class RptBK0713F_Out
         Fields("FURI_UKEI").Value = Format(CDec(RowM("F_UKEI")), "#,##0")
         Fields("FURI_KOSU").Value = Format(CDec(RowM("F_KOSU")), "#,##0")
         ' This total is opening stock plus purchases plus transfers plus the F columns. For
-        ' example, 100 + 50 + -20 + 0 = 130. Unlike the other _DKEI fields, it always reads the
-        ' _DKEI source columns.
-        Fields("STOTAL_DKEI").Value = Format(CDec(RowM("Z_DKEI")) + CDec(RowM("S_DKEI")) + CDec(RowM("I_DKEI")) + CDec(RowM("F_DKEI")), "#,##0")
+        ' example, 100 + 50 + -20 + 0 = 130. Like the other _DKEI fields, it reads the _UKEI
+        ' source columns when 下代 is not shown.
+        If gintIni下代表示 = 0 Then
+            Fields("STOTAL_DKEI").Value = Format(CDec(RowM("Z_UKEI")) + CDec(RowM("S_UKEI")) + CDec(RowM("I_UKEI")) + CDec(RowM("F_UKEI")), "#,##0")
+        Else
+            Fields("STOTAL_DKEI").Value = Format(CDec(RowM("Z_DKEI")) + CDec(RowM("S_DKEI")) + CDec(RowM("I_DKEI")) + CDec(RowM("F_DKEI")), "#,##0")
+        End If
         Fields("STOTAL_UKEI").Value = Format(CDec(RowM("Z_UKEI")) + CDec(RowM("S_UKEI")) + CDec(RowM("I_UKEI")) + CDec(RowM("F_UKEI")), "#,##0")
         Fields("URI_UKEI").Value = Format(CDec(RowM("U_UKEI")), "##,###,###,##0")
         Fields("URI_KOSU").Value = Format(CDec(RowM("U_KOSU")), "##,###,###,##0")

@@ -50,6 +50,7 @@ Partial Public Class mFrmBK0713F
                     objPARA設定 = New FrmBK0713F_設定
 
                     objPARA設定.ShowDialog()
+                    objPARA設定.Dispose()
 
                     objPARA設定 = Nothing
 
@@ -80,6 +81,7 @@ Partial Public Class mFrmBK0713F
                             ' above zero. gintPrintType 1 is a normal print, 2 a sample and 3 a
                             ' list.
                             objPrint.ShowDialog()
+                            objPrint.Dispose()
 
                             objPrint = Nothing
 
@@ -107,6 +109,7 @@ Partial Public Class mFrmBK0713F
                             gintPrintType = 2
 
                             objPrint.ShowDialog()
+                            objPrint.Dispose()
 
                             objPrint = Nothing
 
@@ -149,6 +152,7 @@ Partial Public Class mFrmBK0713F
                                 gintPrintType = 3
 
                                 objPrint.ShowDialog()
+                                objPrint.Dispose()
 
                                 objPrint = Nothing
                             End If

@@ -214,7 +214,7 @@ EXT11:
 
             '　移管
             If gudt項目Data(13).mintFlag = 1 Then
-                If CLng(gFrmプリント範囲.txt委託From.Text) = 0 And CLng(gFrmプリント範囲.txt委託To.Text) = 999999999 Then
+                If CLng(gFrmプリント範囲.txt委託From.Text) = 0 And CLng(gFrmプリント範囲.txt委託To.Text) >= 999999999 Then
                     GoTo EXT12
                 Else
                     .gPara基本(19).blnWhereFlag = True

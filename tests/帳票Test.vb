@@ -123,9 +123,10 @@ Public Class 帳票Test
     <Fact>
     Public Sub F5_下代表示0は原価の行と率を隠し_売価を出す()
         Assert.Equal(2, F5(Sub(f) gintIni下代表示 = 0))
-        ' 明細 81/810: 2 行目（原価の行）が「売価」になり、前回棚卸 15000・売上 17500・帳簿 12500・棚卸 12000
+        ' 明細 81/810: 2 行目（原価の行）が「売価」になり、前回棚卸 15000・売上 17500・帳簿 12500・棚卸 12000、
+        '  在庫計も売価で 15000 + 18000 - 3000 + 0 = 30000（原価の 18300 ではない）
         Dim dic810 As Dictionary(Of String, String) = 区分の文字("81", "Detail").Single(Function(d) d("lblCD") = "810")
-        Assert.Equal({"売価", "15,000", "17,500", "12,500", "12,000"}, 値(dic810, "lblTITLE_DKEI", "lblZEN_TANA_DKEI", "lblURI_DKEI", "lblKEISAN_DKEI", "lblZITU_DKEI"))
+        Assert.Equal({"売価", "15,000", "17,500", "12,500", "12,000", "30,000"}, 値(dic810, "lblTITLE_DKEI", "lblZEN_TANA_DKEI", "lblURI_DKEI", "lblKEISAN_DKEI", "lblZITU_DKEI", "lblSTOTAL_DKEI"))
         ' 店舗合計: 前回棚卸 15000+4000、売上 17500+3000
         Dim dicT As Dictionary(Of String, String) = 区分の文字("81", "GrpFTENPO").Single()
         Assert.Equal({"売価", "19,000", "20,500"}, 値(dicT, "lblTITLE_DKEI_TENPO", "TextBox3", "lblURI_DKEI_TENPO"))
