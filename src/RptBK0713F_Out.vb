@@ -10,7 +10,7 @@ Public Class RptBK0713F_Out
     ''' <summary>
     ''' Shading counter for detail rows. It is raised in Detail_Format and reset in GrpFSUB_Format.
     ''' </summary>
-    Private i As Integer = 0
+    Private mintShadeCnt As Integer = 0
 
 
     ''' <summary>
@@ -18,7 +18,7 @@ Public Class RptBK0713F_Out
     ''' every row by then. Rows added afterwards are never fetched, and the same count is used as
     ''' the progress bar maximum.
     ''' </summary>
-    Private mintDitailMax As Integer = gdtbMain.Rows.Count
+    Private mintDetailMax As Integer = gdtbMain.Rows.Count
 
     Private RowM As DataRow
 
@@ -387,7 +387,7 @@ Public Class RptBK0713F_Out
         Fields("TITLE").Value = gHeaderTitle
 
         ' Index 0 is the bar maximum, and FetchData updates index 1 as rows are read.
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
 
     End Sub
 
@@ -397,7 +397,7 @@ Public Class RptBK0713F_Out
 
         ' The fetch ends once the cursor passes the last row. With an empty gdtbMain, the first
         ' call ends the report with no detail rows.
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
             Exit Sub
         End If
@@ -475,7 +475,7 @@ Public Class RptBK0713F_Out
         Fields("LOSUU_UKEI").Value = Format(CDec(RowM("TA_UKEI")) - CDec(RowM("TY_UKEI")), "##,###,###,##0")
         Fields("LOSUU_KOSU").Value = Format(CDec(RowM("TA_KOSU")) - CDec(RowM("TY_KOSU")), "##,###,###,##0")
 
-        ' The cursor and the progress value advance together, so the bar reaches mintDitailMax on
+        ' The cursor and the progress value advance together, so the bar reaches mintDetailMax on
         ' the last row.
         mintI = mintI + 1
         gcntFP.mcntFPintPbar(1) = mintI
@@ -527,12 +527,12 @@ Public Class RptBK0713F_Out
 
         ' Rows alternate between white and WhiteSmoke. The counter is reset to 0 in the subgroup
         ' footer, so each subgroup starts on a white row.
-        If i Mod 2 = 0 Then
+        If mintShadeCnt Mod 2 = 0 Then
             Me.Detail.BackColor = System.Drawing.Color.White
         Else
             Me.Detail.BackColor = System.Drawing.Color.WhiteSmoke
         End If
-        i = i + 1
+        mintShadeCnt = mintShadeCnt + 1
     End Sub
 
     ''' <summary>
@@ -559,7 +559,7 @@ Public Class RptBK0713F_Out
         End If
 
         ' Resets the shading counter so the next subgroup's first detail row is white.
-        i = 0
+        mintShadeCnt = 0
 
     End Sub
 
@@ -787,7 +787,7 @@ Public Class RptBK0713F_Out
 
     Private Sub sub検索条件設定処理()
 
-        Dim dtbTilet As New DataTable
+        Dim dtbTitle As New DataTable
         Dim intMax As Integer
         Dim strSortOrder As String
         Dim dtb As DataTable   '//ADD 20030913
@@ -796,32 +796,32 @@ Public Class RptBK0713F_Out
 
         ' Ascending POSY, so conditions print in the on-screen order of their input fields.
         strSortOrder = " POSY "
-        Call subdtbTilet_New_Set(dtbTilet)
+        Call subdtbTitle_New_Set(dtbTitle)
         ' Starts at -1 so that Sub検索条件格納 leaves it at the last row index.
         intMax = -1
-        Call Sub検索条件格納(dtbTilet, intMax)
+        Call Sub検索条件格納(dtbTitle, intMax)
 
 
         '//ADD 20030913 START 順番がランダムで取得してくる為、ここに並び替え処理を追加
-        dtvTitle = dtbTilet.DefaultView
+        dtvTitle = dtbTitle.DefaultView
         ' Clone copies only the columns. Rows are imported one by one in the view's POSY order so
         ' the new table holds them in that physical order. This matters because Sub検索条件設定 reads
         ' Rows(i) by index, and an index ignores DefaultView.Sort. Sorting the view alone would
         ' leave the header labels in the old order.
-        dtb = dtbTilet.Clone
+        dtb = dtbTitle.Clone
         dtvTitle.Sort = strSortOrder
       
         Dim drwvTitle As DataRowView
         For Each drwvTitle In dtvTitle
             dtb.ImportRow(drwvTitle.Row)
         Next
-        dtbTilet.Clear()
-        dtbTilet = dtb
+        dtbTitle.Clear()
+        dtbTitle = dtb
         '//ADD 20030913 END
 
-        Call Sub検索条件設定(dtbTilet, intMax)
+        Call Sub検索条件設定(dtbTitle, intMax)
 
-        dtbTilet = Nothing
+        dtbTitle = Nothing
 
         ' ''2005.11.22
         Dim radioIndex As Integer = 2
@@ -895,7 +895,7 @@ Public Class RptBK0713F_Out
 
         ' Column headers come from header set 1. H1 and H2 come from set 4 and depend on the
         ' grouping. If neither flag is 1, H1 and H2 keep their layout text.
-        Dim lblIndex As Integer = 1
+        Dim intHeaderIndex As Integer = 1
         If gintRbnFlag1 = 1 Then
             Me.lblH1.Text = gudt帳票ヘッダー項目Data(4).mstrHeaderNm1
             Me.lblH2.Text = gudt帳票ヘッダー項目Data(4).mstrHeaderNm2
@@ -904,22 +904,22 @@ Public Class RptBK0713F_Out
             Me.lblH2.Text = gudt帳票ヘッダー項目Data(4).mstrHeaderNm4
         End If
 
-        Me.lblH3.Text = gudt帳票ヘッダー項目Data(lblIndex).mstrHeaderNm3
-        Me.lblH4.Text = gudt帳票ヘッダー項目Data(lblIndex).mstrHeaderNm4
-        Me.lblH5.Text = gudt帳票ヘッダー項目Data(lblIndex).mstrHeaderNm5
-        Me.lblH6.Text = gudt帳票ヘッダー項目Data(lblIndex).mstrHeaderNm6
-        Me.lblH7.Text = gudt帳票ヘッダー項目Data(lblIndex).mstrHeaderNm7
-        Me.lblH8.Text = gudt帳票ヘッダー項目Data(lblIndex).mstrHeaderNm8
-        Me.lblH9.Text = gudt帳票ヘッダー項目Data(lblIndex).mstrHeaderNm9
-        Me.lblH10.Text = gudt帳票ヘッダー項目Data(lblIndex).mstrHeaderNm10
-        Me.lblH12.Text = gudt帳票ヘッダー項目Data(lblIndex).mstrHeaderNm12
+        Me.lblH3.Text = gudt帳票ヘッダー項目Data(intHeaderIndex).mstrHeaderNm3
+        Me.lblH4.Text = gudt帳票ヘッダー項目Data(intHeaderIndex).mstrHeaderNm4
+        Me.lblH5.Text = gudt帳票ヘッダー項目Data(intHeaderIndex).mstrHeaderNm5
+        Me.lblH6.Text = gudt帳票ヘッダー項目Data(intHeaderIndex).mstrHeaderNm6
+        Me.lblH7.Text = gudt帳票ヘッダー項目Data(intHeaderIndex).mstrHeaderNm7
+        Me.lblH8.Text = gudt帳票ヘッダー項目Data(intHeaderIndex).mstrHeaderNm8
+        Me.lblH9.Text = gudt帳票ヘッダー項目Data(intHeaderIndex).mstrHeaderNm9
+        Me.lblH10.Text = gudt帳票ヘッダー項目Data(intHeaderIndex).mstrHeaderNm10
+        Me.lblH12.Text = gudt帳票ヘッダー項目Data(intHeaderIndex).mstrHeaderNm12
 
         ' A String compared with Nothing using = is also true for "", so an empty header name
         ' falls back to "粗利率".
-        If gudt帳票ヘッダー項目Data(lblIndex).mstrHeaderNm11 = Nothing Then
+        If gudt帳票ヘッダー項目Data(intHeaderIndex).mstrHeaderNm11 = Nothing Then
             Me.lblH11.Text = "粗利率"
         Else
-            Me.lblH11.Text = gudt帳票ヘッダー項目Data(lblIndex).mstrHeaderNm11
+            Me.lblH11.Text = gudt帳票ヘッダー項目Data(intHeaderIndex).mstrHeaderNm11
         End If
 
 
@@ -929,7 +929,7 @@ Public Class RptBK0713F_Out
     ''' <summary>
     ''' Must get a fresh table, because adding these columns a second time throws.
     ''' </summary>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
         dtbtitle.Clear()
         ' Defaults let rows that skip TO and TOFLAG read back as "" and 0. The loader's CInt and
         ' CStr then never meet DBNull, and a TOFLAG of 0 keeps the upper bound hidden.

@@ -142,10 +142,10 @@ Public Class cls共通処理
     End Function
 
     '***********************************************************************************
-    '*　@機能      : pfcGetRrinrSEQ_999
+    '*　@機能      : pfcGetPrintSEQ_999
     '*　@機能説明  : 文書管理連番をシーケンス seq_999 から取得する
     '***********************************************************************************
-    Public Function pfcGetRrinrSEQ_999() As Boolean
+    Public Function pfcGetPrintSEQ_999() As Boolean
         Using cmd As New Npgsql.NpgsqlCommand("SELECT nextval('seq_999')", mcnnMate)
             mintPrintSEQ_999 = CInt(cmd.ExecuteScalar())
         End Using

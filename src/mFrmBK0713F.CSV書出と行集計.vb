@@ -248,8 +248,8 @@ Partial Public Class mFrmBK0713F
         Dim intRCNT As Integer
         Dim intI As Integer
 
-        Dim cheimei As Decimal          '' 粗利計算用
-        Dim cheikei As Decimal          '' 粗利計算用
+        Dim dec分子 As Decimal          '' 粗利計算用
+        Dim dec分母 As Decimal          '' 粗利計算用
 
         'プログレスバー表示
         intRCNT = gdtbMain.Rows.Count
@@ -317,16 +317,16 @@ Partial Public Class mFrmBK0713F
                 If gintIni下代表示 = 0 Then
                     strItemData = strItemData + CStr(0) + ","
                 Else
-                    cheimei = CDec(drwROW.Item("U_DKEI"))
-                    cheikei = CDec(drwROW.Item("U_UKEI"))
+                    dec分子 = CDec(drwROW.Item("U_DKEI"))
+                    dec分母 = CDec(drwROW.Item("U_UKEI"))
 
                     ' If cost or sales is zero or below, 0 is written instead of a rate, which
                     ' also avoids division by zero. For example, U_DKEI 700 and U_UKEI 1000 give
                     ' 70.00.
-                    If (cheimei <= 0) Or (cheikei <= 0) Then
+                    If (dec分子 <= 0) Or (dec分母 <= 0) Then
                         strItemData = strItemData + CStr(0) + ","
                     Else
-                        strItemData = strItemData + Format(((cheimei / cheikei) * 100), "#0.00") + ","
+                        strItemData = strItemData + Format(((dec分子 / dec分母) * 100), "#0.00") + ","
                     End If
                 End If
 
@@ -339,13 +339,13 @@ Partial Public Class mFrmBK0713F
                 ' Gross margin uses U_DKEI even when cost is hidden. For example, U_UKEI 1000 and
                 ' U_DKEI 700 give (1000 - 700) / 1000 * 100 = 30.00. A margin or sales figure of
                 ' zero or below writes 0.
-                cheimei = CDec(drwROW.Item("U_UKEI")) - CDec(drwROW.Item("U_DKEI"))
-                cheikei = CDec(drwROW.Item("U_UKEI"))
+                dec分子 = CDec(drwROW.Item("U_UKEI")) - CDec(drwROW.Item("U_DKEI"))
+                dec分母 = CDec(drwROW.Item("U_UKEI"))
 
-                If (cheimei <= 0) Or (cheikei <= 0) Then
+                If (dec分子 <= 0) Or (dec分母 <= 0) Then
                     strItemData = strItemData + CStr(0) + ","
                 Else
-                    strItemData = strItemData + Format(((cheimei / cheikei) * 100), "#0.00") + ","
+                    strItemData = strItemData + Format(((dec分子 / dec分母) * 100), "#0.00") + ","
                 End If
 
                 ' The loop stops at the first row that fails to write, and no later rows are
@@ -467,24 +467,24 @@ Partial Public Class mFrmBK0713F
     '''====================================================================================================
     Private Sub subRowData_Syori(ByVal intTYpe As Integer, ByVal dROW As DataRow)
 
-        Dim strHit(3) As Object
+        Dim objKey(3) As Object
 
         'Workのキー格納
         gintTENPO = dROW.Item("GTENPO")
         gintBUMON = dROW.Item("GBUMON")
         gintMAKER = dROW.Item("GMAKER")
         glngSYOHN = dROW.Item("GSYOHN")
-        strHit(0) = gintTENPO
-        strHit(1) = gintBUMON
-        strHit(2) = gintMAKER
-        strHit(3) = glngSYOHN
+        objKey(0) = gintTENPO
+        objKey(1) = gintBUMON
+        objKey(2) = gintMAKER
+        objKey(3) = glngSYOHN
 
         Dim drwWork As DataRow                            'WORK行
 
         ' Rows.Find needs gdtbWork's primary key to be exactly TENPO, BUMON, MAKER, SYOHN, in this
         ' order. Without a primary key it throws MissingPrimaryKeyException, and a key of a
         ' different length throws as well.
-        drwWork = gdtbWork.Rows.Find(strHit)
+        drwWork = gdtbWork.Rows.Find(objKey)
         If drwWork Is Nothing Then
             '     '該当データなし＝新規データ
             drwWork = gdtbWork.NewRow
@@ -578,19 +578,19 @@ Partial Public Class mFrmBK0713F
     '''====================================================================================================
     Private Sub subRowData_Bumon_Syori(ByVal intTYpe As Integer, ByVal dROW As DataRow)
 
-        Dim strHit(1) As Object
+        Dim objKey(1) As Object
 
         'Workのキー格納
         gintTENPO = dROW.Item("GTENPO")
         gintBUMON = dROW.Item("GBUMON")
-        strHit(0) = gintTENPO
-        strHit(1) = gintBUMON
+        objKey(0) = gintTENPO
+        objKey(1) = gintBUMON
 
         Dim drwWork As DataRow                            'WORK行
 
         ' The same Find rule applies: gdtbBumonG's primary key must be TENPO and BUMON, in this
         ' order.
-        drwWork = gdtbBumonG.Rows.Find(strHit)
+        drwWork = gdtbBumonG.Rows.Find(objKey)
         If drwWork Is Nothing Then
             '     '該当データなし＝新規データ
             drwWork = gdtbBumonG.NewRow

@@ -248,7 +248,7 @@ Partial Public Class mFrmBK0713F
         gintIni端末 = gobjCommDB.Xml初期設定.Xml端末
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = gobjCommDB.Xml初期設定.Xml担当者
-        gintInt複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
+        gintIni複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
         gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル
 
         gstrIniCSV_READ_PATH = gobjCommDB.Xml初期設定.XmlCSV_READ_PATH
@@ -366,7 +366,7 @@ Partial Public Class mFrmBK0713F
     '*　@機能説明  : 表示時処理
     '*　@備考      : 
     '***********************************************************************************
-    Private Sub FrmBK0713F_Shown(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Shown
+    Private Sub mFrmBK0713F_Shown(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Shown
         Dim intLoop As Integer
 
         '-------------------------------------------------
@@ -514,11 +514,11 @@ Partial Public Class mFrmBK0713F
 
     Private Sub subCommand_処理()
         ' Entry 1 is read, not 0, so the command data must have at least two entries.
-        If gudtCommandData(1).mstrConnand = "" Then
+        If gudtCommandData(1).mstrCommand = "" Then
             gint処理タイプ = 0
         Else
             ' Val reads only the leading number, e.g. "3abc" gives 3 and "abc" gives 0.
-            gint処理タイプ = Val(gudtCommandData(1).mstrConnand)
+            gint処理タイプ = Val(gudtCommandData(1).mstrCommand)
         End If
     End Sub
 

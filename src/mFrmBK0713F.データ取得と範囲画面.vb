@@ -641,9 +641,9 @@ Partial Public Class mFrmBK0713F
     '=========================================================================
     Private Sub subBumon_GRitu_Get()
         '初期処理
-        Dim W_APLNO As Decimal
+        Dim W_DKEI As Decimal
         Dim W_RITU As Decimal
-        Dim W_WRITU As Decimal
+        Dim W_UKEI As Decimal
         Dim lngBUMON As Integer
         Dim R1 As Integer
         Dim RowK As DataRow
@@ -651,22 +651,22 @@ Partial Public Class mFrmBK0713F
         For R1 = 0 To gdtbBumonG.Rows.Count - 1
             RowK = gdtbBumonG.Rows(R1)
             lngBUMON = RowK.Item("BUMON")
-            W_APLNO = RowK.Item("DKEI")
-            W_WRITU = RowK.Item("UKEI")
+            W_DKEI = RowK.Item("DKEI")
+            W_UKEI = RowK.Item("UKEI")
             ' Or and And do not short-circuit in VB, but every operand here is a plain comparison,
             ' so evaluating all of them has no side effects.
-            If W_APLNO = 0 Or W_WRITU = 0 Then
+            If W_DKEI = 0 Or W_UKEI = 0 Then
                 W_RITU = RowK.Item("GENKARITU")
-            ElseIf W_APLNO > 0 And W_WRITU < 0 Then
+            ElseIf W_DKEI > 0 And W_UKEI < 0 Then
                 W_RITU = RowK.Item("GENKARITU")
-            ElseIf W_APLNO < 0 And W_WRITU > 0 Then
+            ElseIf W_DKEI < 0 And W_UKEI > 0 Then
                 W_RITU = RowK.Item("GENKARITU")
-            ElseIf W_APLNO < 0 And W_WRITU < 0 Then
+            ElseIf W_DKEI < 0 And W_UKEI < 0 Then
                 ' Both values are negative here. Negating both gives the same quotient as a plain
                 ' division: -700 / -1000 gives 0.7, the same as 700 / 1000.
-                W_RITU = W_APLNO * -1 / (W_WRITU * -1)
+                W_RITU = W_DKEI * -1 / (W_UKEI * -1)
             Else
-                W_RITU = W_APLNO / W_WRITU
+                W_RITU = W_DKEI / W_UKEI
             End If
             ' The ratio is passed through gobj4Out5in with type 1 and digit setting 5 before it is
             ' stored. Every DKEI worked out later from RITU uses this processed value, not the raw
@@ -737,15 +737,15 @@ Partial Public Class mFrmBK0713F
         For L = 0 To strData.GetUpperBound(0)
             Select Case L
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
             End Select
         Next
 	End Sub

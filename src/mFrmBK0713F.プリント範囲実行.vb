@@ -146,7 +146,7 @@ Partial Public Class mFrmBK0713F
 
                             ' The PDF file is written before the list print dialog, and that
                             ' dialog opens only when this returns 0.
-                            intSts = subPDFFile_Out()
+                            intSts = fncPDFFile_Out()
 
                             If intSts = 0 Then
                                 gintPrintType = 3

@@ -148,7 +148,7 @@ Partial Public Class mFrmBK0713F
     '                        2 = 「ファイル存在」
     '                   その他 = 「例外エラー」
     '----------------------------------------------------------------------
-    Private Function subPDFFile_Out() As Int32
+    Private Function fncPDFFile_Out() As Int32
 
         '-------------------- ＣＳＶファイル出力処理 --------------------
         '会話ボックスのタイトル

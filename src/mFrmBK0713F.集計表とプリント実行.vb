@@ -295,8 +295,8 @@ Partial Public Class mFrmBK0713F
     '********************************************************************************
     Private Sub subプリント実行処理()
 
-        Dim blnBreak As Boolean
-        Dim strTableName As String
+        Dim blnContinue As Boolean
+        Dim strSort As String
         Dim dv As DataView
         Dim drv As DataRowView
         Dim dtbTemp As DataTable
@@ -305,11 +305,11 @@ Partial Public Class mFrmBK0713F
         Dim dRow As DataRow
 
         'ソート順設定
-        strTableName = "TENPO , GRUP , CD "
+        strSort = "TENPO , GRUP , CD "
 
-        ' Each stage runs only while blnBreak is still True, so the first stage that returns False
+        ' Each stage runs only while blnContinue is still True, so the first stage that returns False
         ' skips all later stages. The progress reset at the end still runs.
-        blnBreak = True
+        blnContinue = True
 
         With gFrmプリント範囲
             .CntFP.mcntFPintPbar(0) = 10
@@ -368,15 +368,15 @@ Partial Public Class mFrmBK0713F
             End If
 
             '期間データ取得
-            If blnBreak Then
+            If blnContinue Then
 
                 .CntFP.mcntFPintPbar(1) = 2
                 Call .CntFP.cntsubFP_Disp(6)
 
-                blnBreak = Fnc期間データ取得()
+                blnContinue = Fnc期間データ取得()
             End If
 
-            If blnBreak Then
+            If blnContinue Then
 
                 .CntFP.mcntFPintPbar(1) = 3
                 Call .CntFP.cntsubFP_Disp(6)
@@ -385,49 +385,49 @@ Partial Public Class mFrmBK0713F
                 ' failing stops the later stages.
                 If gint処理タイプ = 0 Then
                     If Fncプリント棚卸取得() = False Then
-                        blnBreak = False
+                        blnContinue = False
                     End If
                 Else
                     If Fncプリント在庫取得() = False Then
-                        blnBreak = False
+                        blnContinue = False
                     End If
                 End If
 
             End If
 
             '　売価還元期首在庫取得処理
-            If blnBreak Then
+            If blnContinue Then
 
                 .CntFP.mcntFPintPbar(1) = 4
                 Call .CntFP.cntsubFP_Disp(6)
 
-                blnBreak = Fnc売価還元期首()
+                blnContinue = Fnc売価還元期首()
             End If
 
             '　売価還元データ取得処理
-            If blnBreak Then
+            If blnContinue Then
 
                 .CntFP.mcntFPintPbar(1) = 5
                 Call .CntFP.cntsubFP_Disp(6)
 
-                blnBreak = Fnc売価還元データ()
+                blnContinue = Fnc売価還元データ()
             End If
 
-            If blnBreak Then
+            If blnContinue Then
                 .CntFP.mcntFPintPbar(1) = 6
                 Call .CntFP.cntsubFP_Disp(6)
 
-                blnBreak = Fnc売価還元_Main()
+                blnContinue = Fnc売価還元_Main()
             End If
 
-            If blnBreak Then
+            If blnContinue Then
                 .CntFP.mcntFPintPbar(1) = 7
                 Call .CntFP.cntsubFP_Disp(6)
 
-                blnBreak = FncWork_To_Main()
+                blnContinue = FncWork_To_Main()
             End If
 
-            If blnBreak Then
+            If blnContinue Then
                 .CntFP.mcntFPintPbar(1) = 8
                 Call .CntFP.cntsubFP_Disp(6)
 
@@ -435,7 +435,7 @@ Partial Public Class mFrmBK0713F
                 ' Clone copies the schema and the TENPO+CD primary key but no rows. ImportRow then
                 ' adds the rows in view order: TENPO, then GRUP, then CD.
                 dtbTemp = gdtbMain.Clone()
-                dv.Sort = strTableName
+                dv.Sort = strSort
 
                 For Each drv In dv
 
@@ -451,7 +451,7 @@ Partial Public Class mFrmBK0713F
 
             End If
             '部門雑区分が売価の行の税抜計と帳簿金額を0にする
-            If blnBreak Then
+            If blnContinue Then
                 .CntFP.mcntFPintPbar(1) = 9
                 Call .CntFP.cntsubFP_Disp(6)
 
@@ -485,7 +485,7 @@ Partial Public Class mFrmBK0713F
             End If
 
 
-            If blnBreak Then
+            If blnContinue Then
                 .CntFP.mcntFPintPbar(1) = 10
                 Call .CntFP.cntsubFP_Disp(6)
 

@@ -20,13 +20,13 @@ Public Class mFrmRptPrint
     ''' The date and the document sequence are fetched before any branch, so every log line below
     ''' carries a fresh mintPrintSEQ_999.
     ''' </summary>
-    Private Sub mFrmRptPrint_get_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub mFrmRptPrint_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         ''########## システムから日付取得  ##########
         gobjCommDB.pfcGetSysdate()
 
         '文書管理連番取得
-        gobjCommDB.pfcGetRrinrSEQ_999()
+        gobjCommDB.pfcGetPrintSEQ_999()
 
         Dim oThread As System.Threading.Thread
 
@@ -51,7 +51,7 @@ Public Class mFrmRptPrint
                 End With
             Case 2
                 Dim rpt As New RptBK0713F_Out
-                Dim ff As Boolean = False
+                Dim blnFound As Boolean = False
                 Viewer1.Document = rpt.Document
 
                 gstrIniプリンター = gstrPrinterNm
@@ -63,17 +63,17 @@ Public Class mFrmRptPrint
                     rpt.Document.Print(True, True, False)
                 Else
                     ' Only an exact match with an installed printer name is used. If none matches,
-                    ' ff stays False and the dialog path below runs.
-                    For Each pppp As String In PrinterSettings.InstalledPrinters
-                        If pppp = gstrIniプリンター Then
+                    ' blnFound stays False and the dialog path below runs.
+                    For Each strPrinter As String In PrinterSettings.InstalledPrinters
+                        If strPrinter = gstrIniプリンター Then
                             rpt.Document.Printer.PrinterName = gstrIniプリンター
                             rpt.run(False)
                             rpt.Document.Print(False, False, False)
-                            ff = True
+                            blnFound = True
                             Exit For
                         End If
                     Next
-                    If ff = False Then
+                    If blnFound = False Then
                         rpt.run(False)
                         rpt.Document.Print(True, True, False)
                     End If
@@ -96,7 +96,7 @@ Public Class mFrmRptPrint
 
                 rpt.Run()
 
-                ' The target path is the file chosen in the save dialog of subPDFFile_Out.
+                ' The target path is the file chosen in the save dialog of fncPDFFile_Out.
                 PdfExport1.Export(rpt.Document, gobjCommDB.mstrCSV_Write_File_Name)
 
 
@@ -198,20 +198,20 @@ Public Class mFrmRptPrint
 
         Me.Refresh()
 
-        Dim PrintDoc As New PrintDialog
-        PrintDoc.Document = Viewer1.Document.Printer
-        PrintDoc.AllowPrintToFile = False
+        Dim dlgPrint As New PrintDialog
+        dlgPrint.Document = Viewer1.Document.Printer
+        dlgPrint.AllowPrintToFile = False
 
         ' 2ページ目以降がある場合は、印刷範囲に「ページ指定」を許可する。
         ''----------------------------------------------------------------------------------
         If 1 < Viewer1.Document.Pages.Count Then
-            PrintDoc.AllowSomePages = True
-            PrintDoc.PrinterSettings.PrintRange = PrintRange.SomePages
-            PrintDoc.PrinterSettings.FromPage = 1
-            PrintDoc.PrinterSettings.ToPage = Viewer1.Document.Pages.Count
+            dlgPrint.AllowSomePages = True
+            dlgPrint.PrinterSettings.PrintRange = PrintRange.SomePages
+            dlgPrint.PrinterSettings.FromPage = 1
+            dlgPrint.PrinterSettings.ToPage = Viewer1.Document.Pages.Count
         End If
 
-        If PrintDoc.ShowDialog() = DialogResult.OK Then
+        If dlgPrint.ShowDialog() = DialogResult.OK Then
             ' 印刷が実行された場合
             ''----------------------------------------------------------------------------------
             Me.Cursor = Cursors.WaitCursor
@@ -222,14 +222,14 @@ Public Class mFrmRptPrint
 
             Me.Cursor = Cursors.Default
 
-            PrintDoc = Nothing
+            dlgPrint = Nothing
 
             ' The preview closes only after a confirmed print. Cancelling the dialog leaves it
             ' open.
             Me.Close()
 
         End If
-        PrintDoc = Nothing
+        dlgPrint = Nothing
 
     End Sub
 

@@ -34,7 +34,7 @@ Public Module modBK0713F
     Public gintIni端末 As Integer
     Public gstrIni端末名称 As String = ""
     Public glngIni担当者 As Long
-    Public gintInt複数起動 As Integer
+    Public gintIni複数起動 As Integer
     Public gstrIniオラクル As String = ""
     Public gstrIniCSV_READ_PATH As String = ""
     Public gstrIniCSV_READ_PATHLast As String = ""
@@ -201,7 +201,7 @@ Public Module modBK0713F
     End Structure
 
     Public Structure udtCommandData
-        Dim mstrConnand As String
+        Dim mstrCommand As String
     End Structure
 
     '==================================================================
