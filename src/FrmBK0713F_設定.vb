@@ -25,7 +25,6 @@ Public Class FrmBK0713F_設定
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub FrmBK0713F_設定_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
-        Dim cntindex As Integer
         Dim LoopCount As Integer
 
 
@@ -58,7 +57,7 @@ Public Class FrmBK0713F_設定
         CntFP.mcntFPcolFColor(F実行) = Color.DarkGreen
         '20181008 ↑
 
-        '全ボタンの使用可否のステータスを退避する"
+        '全ボタンの使用可否のステータスを退避する
         For LoopCount = 1 To 24
             ' Slots 1 to 24 are saved; slot 0 is enabled above but not saved here.
             Fkey(LoopCount) = CntFP.mcntFPintF_FUNC(LoopCount)

@@ -572,14 +572,12 @@ Partial Public Class Frmプリント範囲
         mblnERR_On = True
         strMsg = If(fncItem(intI).mstrMemo1, "").Trim
         If strMsg.Length = 0 Then
-            strMsg = ""
             Try
                 If gobjCommDB IsNot Nothing AndAlso gobjCommDB.FncGET_MSG(17, 17) Then
                     strMsg = gobjCommDB.mstrMsg_1
                 End If
             Catch ex As Exception
                 ' メッセージが読めなくても入力エラーとして扱う
-                strMsg = ""
             End Try
         End If
         CntFP.mcntFPstrMsg = strMsg

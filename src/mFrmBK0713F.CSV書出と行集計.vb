@@ -29,9 +29,6 @@ Partial Public Class mFrmBK0713F
     '   ************************************************************************************************
     Private Sub subＣＳＶ書出処理()
 
-        Dim strFileName As String
-        Dim intFileStatus As Integer
-
         'メンバー初期化
         With gobjCommDB
             If .FncGET_MSG(26, 26) = True Then
@@ -57,9 +54,7 @@ Partial Public Class mFrmBK0713F
         '-------------------------
         gobjCommDB.pfcCSV_Write_Main()
         '--------------------------
-        strFileName = gobjCommDB.mstrCSV_Write_File_Name
-        intFileStatus = gobjCommDB.mintCSV_Write_Status
-        Select Case intFileStatus
+        Select Case gobjCommDB.mintCSV_Write_Status
             Case 0
                 'ＣＳＶ書込み共通関数
                 '-------------------------
@@ -315,7 +310,7 @@ Partial Public Class mFrmBK0713F
                 ' When cost is hidden this rate is still written, as 0, so the row stays as wide
                 ' as the title, which always contains mstrHeaderNm6.
                 If gintIni下代表示 = 0 Then
-                    strItemData = strItemData + CStr(0) + ","
+                    strItemData = strItemData + "0" + ","
                 Else
                     dec分子 = CDec(drwROW.Item("U_DKEI"))
                     dec分母 = CDec(drwROW.Item("U_UKEI"))
@@ -324,7 +319,7 @@ Partial Public Class mFrmBK0713F
                     ' also avoids division by zero. For example, U_DKEI 700 and U_UKEI 1000 give
                     ' 70.00.
                     If (dec分子 <= 0) Or (dec分母 <= 0) Then
-                        strItemData = strItemData + CStr(0) + ","
+                        strItemData = strItemData + "0" + ","
                     Else
                         strItemData = strItemData + Format(((dec分子 / dec分母) * 100), "#0.00") + ","
                     End If
@@ -343,7 +338,7 @@ Partial Public Class mFrmBK0713F
                 dec分母 = CDec(drwROW.Item("U_UKEI"))
 
                 If (dec分子 <= 0) Or (dec分母 <= 0) Then
-                    strItemData = strItemData + CStr(0) + ","
+                    strItemData = strItemData + "0" + ","
                 Else
                     strItemData = strItemData + Format(((dec分子 / dec分母) * 100), "#0.00") + ","
                 End If

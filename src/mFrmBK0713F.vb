@@ -386,18 +386,14 @@ Partial Public Class mFrmBK0713F
             AddHandler .Frmプリント範囲_Chk1Chg, AddressOf gFrmプリント範囲_Chk1Chg
             AddHandler .Frmプリント範囲_Chk2chg, AddressOf gFrmプリント範囲_Chk2Chg
             .mstr画面定義_File = mstr画面定義_File
-            ' The assignment after ReDim makes the dialog share these same array instances, so
-            ' edits made in the dialog are visible here.
-            ReDim .gudtCommandData(gudtCommandData.Length)
+            ' The assignments make the dialog share these same array instances, so edits made in
+            ' the dialog are visible here.
             .gudtCommandData = gudtCommandData
             '
-            ReDim .gudtチェックボックス項目Data(gudtチェックボックス項目Data.Length)
             .gudtチェックボックス項目Data = gudtチェックボックス項目Data
             '
-            ReDim .gudtラジオボックス項目Data(gudtラジオボックス項目Data.Length)
             .gudtラジオボックス項目Data = gudtラジオボックス項目Data
             '
-            ReDim .gudt項目Data(gudt項目Data.Length)
             .gudt項目Data = gudt項目Data
             ' The title comes from item 0, so the screen definition must yield at least one item.
             gHeaderTitle = gudt項目Data(0).mstrMemo1.TrimEnd
@@ -582,14 +578,13 @@ Partial Public Class mFrmBK0713F
             '
             objStreamReader = New StreamReader(mstrXml画面定義_File, Shift_JIS)
             '
-            Dim WK_Xml As New XmlData
             ' Exceptions from parsing and from subXml_to_項目Data both land in the Catch.
             Try
                 Dim obj As Object
                 obj = serializer.Deserialize(objStreamReader)
                 ' An empty deserialization result falls back to a blank XmlData rather than
                 ' Nothing.
-                mXml画面定義 = If(obj Is Nothing, WK_Xml, CType(obj, XmlData))
+                mXml画面定義 = If(obj Is Nothing, New XmlData, CType(obj, XmlData))
                 '
                 Call objStreamReader.Close()
                 '

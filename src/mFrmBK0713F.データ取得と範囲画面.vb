@@ -633,7 +633,7 @@ Partial Public Class mFrmBK0713F
         Call subBumon_GRitu_To_gdtbWork()
     End Function
     '=========================================================================
-    ' 処 理 名 : 売価還元部門Ｇ取得 - part 2 部分１
+    ' 処 理 名 : 売価還元部門Ｇ取得 - 部分１
     ' 関 数 名 : subBumon_GRitu_Get
     ' 処理説明 : 
     ' 引    数 : 
@@ -644,13 +644,11 @@ Partial Public Class mFrmBK0713F
         Dim W_DKEI As Decimal
         Dim W_RITU As Decimal
         Dim W_UKEI As Decimal
-        Dim lngBUMON As Integer
         Dim R1 As Integer
         Dim RowK As DataRow
         '
         For R1 = 0 To gdtbBumonG.Rows.Count - 1
             RowK = gdtbBumonG.Rows(R1)
-            lngBUMON = RowK.Item("BUMON")
             W_DKEI = RowK.Item("DKEI")
             W_UKEI = RowK.Item("UKEI")
             ' Or and And do not short-circuit in VB, but every operand here is a plain comparison,
@@ -681,7 +679,7 @@ Partial Public Class mFrmBK0713F
         Next R1
     End Sub
     '=========================================================================
-    ' 処 理 名 : 売価還元部門Ｇ取得 - part 3 部分２
+    ' 処 理 名 : 売価還元部門Ｇ取得 - 部分２
     ' 関 数 名 : subBumon_GRitu_To_gdtbWork
     ' 処理説明 : 
     ' 引    数 : 

@@ -6,8 +6,6 @@ Partial Public Class mFrmBK0713F
     Inherits System.Windows.Forms.Form
 
 
-    '取込対象となる商品数
-
     '***************************************************
     '機能      : プリント範囲入力画面のサプファンクションキー押下-処理
     '引数      : Fkey対応Index
@@ -19,8 +17,6 @@ Partial Public Class mFrmBK0713F
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
 
         Dim objPrint As mFrmRptPrint
-        Dim strFile As String
-        Dim intSts As Integer
 
         Dim objPARA設定 As FrmBK0713F_設定
 
@@ -146,9 +142,7 @@ Partial Public Class mFrmBK0713F
 
                             ' The PDF file is written before the list print dialog, and that
                             ' dialog opens only when this returns 0.
-                            intSts = fncPDFFile_Out()
-
-                            If intSts = 0 Then
+                            If fncPDFFile_Out() = 0 Then
                                 gintPrintType = 3
 
                                 objPrint.ShowDialog()
@@ -187,8 +181,6 @@ Partial Public Class mFrmBK0713F
             End Select
 
         End With
-
-        e = 0
 
     End Sub
 

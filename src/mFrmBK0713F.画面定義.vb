@@ -192,73 +192,71 @@ Partial Public Class mFrmBK0713F
         ' choices of four fields each (flag, X, Y, label). Choice n starts at field 7 + 4*(n-1),
         ' so choice 6 uses fields 27 to 30. A string with fewer than 31 fields throws
         ' IndexOutOfRangeException.
-        Dim intX As Integer = intI
-        gudtチェックボックス項目Data(intX).mintFlag = strData(1)
-        gudtチェックボックス項目Data(intX).mstrGbxNm = strData(2)
-        gudtチェックボックス項目Data(intX).mintLocationX = strData(3)
-        gudtチェックボックス項目Data(intX).mintLocationY = strData(4)
-        gudtチェックボックス項目Data(intX).mintSizeWidth = strData(5)
-        gudtチェックボックス項目Data(intX).mintSizeHeight = strData(6)
-        gudtチェックボックス項目Data(intX).mblnchkNm1Flag = strData(7)
-        gudtチェックボックス項目Data(intX).mintchkNm1_X = strData(8)
-        gudtチェックボックス項目Data(intX).mintchkNm1_Y = strData(9)
-        gudtチェックボックス項目Data(intX).mstrchkNm1 = strData(10)
-        gudtチェックボックス項目Data(intX).mblnchkNm2Flag = strData(11)
-        gudtチェックボックス項目Data(intX).mintchkNm2_X = strData(12)
-        gudtチェックボックス項目Data(intX).mintchkNm2_Y = strData(13)
-        gudtチェックボックス項目Data(intX).mstrchkNm2 = strData(14)
-        gudtチェックボックス項目Data(intX).mblnchkNm3Flag = strData(15)
-        gudtチェックボックス項目Data(intX).mintchkNm3_X = strData(16)
-        gudtチェックボックス項目Data(intX).mintchkNm3_Y = strData(17)
-        gudtチェックボックス項目Data(intX).mstrchkNm3 = strData(18)
-        gudtチェックボックス項目Data(intX).mblnchkNm4Flag = strData(19)
-        gudtチェックボックス項目Data(intX).mintchkNm4_X = strData(20)
-        gudtチェックボックス項目Data(intX).mintchkNm4_Y = strData(21)
-        gudtチェックボックス項目Data(intX).mstrchkNm4 = strData(22)
-        gudtチェックボックス項目Data(intX).mblnchkNm5Flag = strData(23)
-        gudtチェックボックス項目Data(intX).mintchkNm5_X = strData(24)
-        gudtチェックボックス項目Data(intX).mintchkNm5_Y = strData(25)
-        gudtチェックボックス項目Data(intX).mstrchkNm5 = strData(26)
-        gudtチェックボックス項目Data(intX).mblnchkNm6Flag = strData(27)
-        gudtチェックボックス項目Data(intX).mintchkNm6_X = strData(28)
-        gudtチェックボックス項目Data(intX).mintchkNm6_Y = strData(29)
-        gudtチェックボックス項目Data(intX).mstrchkNm6 = strData(30)
+        gudtチェックボックス項目Data(intI).mintFlag = strData(1)
+        gudtチェックボックス項目Data(intI).mstrGbxNm = strData(2)
+        gudtチェックボックス項目Data(intI).mintLocationX = strData(3)
+        gudtチェックボックス項目Data(intI).mintLocationY = strData(4)
+        gudtチェックボックス項目Data(intI).mintSizeWidth = strData(5)
+        gudtチェックボックス項目Data(intI).mintSizeHeight = strData(6)
+        gudtチェックボックス項目Data(intI).mblnchkNm1Flag = strData(7)
+        gudtチェックボックス項目Data(intI).mintchkNm1_X = strData(8)
+        gudtチェックボックス項目Data(intI).mintchkNm1_Y = strData(9)
+        gudtチェックボックス項目Data(intI).mstrchkNm1 = strData(10)
+        gudtチェックボックス項目Data(intI).mblnchkNm2Flag = strData(11)
+        gudtチェックボックス項目Data(intI).mintchkNm2_X = strData(12)
+        gudtチェックボックス項目Data(intI).mintchkNm2_Y = strData(13)
+        gudtチェックボックス項目Data(intI).mstrchkNm2 = strData(14)
+        gudtチェックボックス項目Data(intI).mblnchkNm3Flag = strData(15)
+        gudtチェックボックス項目Data(intI).mintchkNm3_X = strData(16)
+        gudtチェックボックス項目Data(intI).mintchkNm3_Y = strData(17)
+        gudtチェックボックス項目Data(intI).mstrchkNm3 = strData(18)
+        gudtチェックボックス項目Data(intI).mblnchkNm4Flag = strData(19)
+        gudtチェックボックス項目Data(intI).mintchkNm4_X = strData(20)
+        gudtチェックボックス項目Data(intI).mintchkNm4_Y = strData(21)
+        gudtチェックボックス項目Data(intI).mstrchkNm4 = strData(22)
+        gudtチェックボックス項目Data(intI).mblnchkNm5Flag = strData(23)
+        gudtチェックボックス項目Data(intI).mintchkNm5_X = strData(24)
+        gudtチェックボックス項目Data(intI).mintchkNm5_Y = strData(25)
+        gudtチェックボックス項目Data(intI).mstrchkNm5 = strData(26)
+        gudtチェックボックス項目Data(intI).mblnchkNm6Flag = strData(27)
+        gudtチェックボックス項目Data(intI).mintchkNm6_X = strData(28)
+        gudtチェックボックス項目Data(intI).mintchkNm6_Y = strData(29)
+        gudtチェックボックス項目Data(intI).mstrchkNm6 = strData(30)
     End Sub
 
     'ラジオボックス項目定義変換処理
     Private Sub subラジオボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
         ' Same 30-field layout as the check box converter, written into gudtラジオボックス項目Data.
-        Dim intX As Integer = intI
-        gudtラジオボックス項目Data(intX).mintFlag = strData(1)
-        gudtラジオボックス項目Data(intX).mstrGbxNm = strData(2)
-        gudtラジオボックス項目Data(intX).mintLocationX = strData(3)
-        gudtラジオボックス項目Data(intX).mintLocationY = strData(4)
-        gudtラジオボックス項目Data(intX).mintSizeWidth = strData(5)
-        gudtラジオボックス項目Data(intX).mintSizeHeight = strData(6)
-        gudtラジオボックス項目Data(intX).mblnchkNm1Flag = strData(7)
-        gudtラジオボックス項目Data(intX).mintchkNm1_X = strData(8)
-        gudtラジオボックス項目Data(intX).mintchkNm1_Y = strData(9)
-        gudtラジオボックス項目Data(intX).mstrchkNm1 = strData(10)
-        gudtラジオボックス項目Data(intX).mblnchkNm2Flag = strData(11)
-        gudtラジオボックス項目Data(intX).mintchkNm2_X = strData(12)
-        gudtラジオボックス項目Data(intX).mintchkNm2_Y = strData(13)
-        gudtラジオボックス項目Data(intX).mstrchkNm2 = strData(14)
-        gudtラジオボックス項目Data(intX).mblnchkNm3Flag = strData(15)
-        gudtラジオボックス項目Data(intX).mintchkNm3_X = strData(16)
-        gudtラジオボックス項目Data(intX).mintchkNm3_Y = strData(17)
-        gudtラジオボックス項目Data(intX).mstrchkNm3 = strData(18)
-        gudtラジオボックス項目Data(intX).mblnchkNm4Flag = strData(19)
-        gudtラジオボックス項目Data(intX).mintchkNm4_X = strData(20)
-        gudtラジオボックス項目Data(intX).mintchkNm4_Y = strData(21)
-        gudtラジオボックス項目Data(intX).mstrchkNm4 = strData(22)
-        gudtラジオボックス項目Data(intX).mblnchkNm5Flag = strData(23)
-        gudtラジオボックス項目Data(intX).mintchkNm5_X = strData(24)
-        gudtラジオボックス項目Data(intX).mintchkNm5_Y = strData(25)
-        gudtラジオボックス項目Data(intX).mstrchkNm5 = strData(26)
-        gudtラジオボックス項目Data(intX).mblnchkNm6Flag = strData(27)
-        gudtラジオボックス項目Data(intX).mintchkNm6_X = strData(28)
-        gudtラジオボックス項目Data(intX).mintchkNm6_Y = strData(29)
-        gudtラジオボックス項目Data(intX).mstrchkNm6 = strData(30)
+        gudtラジオボックス項目Data(intI).mintFlag = strData(1)
+        gudtラジオボックス項目Data(intI).mstrGbxNm = strData(2)
+        gudtラジオボックス項目Data(intI).mintLocationX = strData(3)
+        gudtラジオボックス項目Data(intI).mintLocationY = strData(4)
+        gudtラジオボックス項目Data(intI).mintSizeWidth = strData(5)
+        gudtラジオボックス項目Data(intI).mintSizeHeight = strData(6)
+        gudtラジオボックス項目Data(intI).mblnchkNm1Flag = strData(7)
+        gudtラジオボックス項目Data(intI).mintchkNm1_X = strData(8)
+        gudtラジオボックス項目Data(intI).mintchkNm1_Y = strData(9)
+        gudtラジオボックス項目Data(intI).mstrchkNm1 = strData(10)
+        gudtラジオボックス項目Data(intI).mblnchkNm2Flag = strData(11)
+        gudtラジオボックス項目Data(intI).mintchkNm2_X = strData(12)
+        gudtラジオボックス項目Data(intI).mintchkNm2_Y = strData(13)
+        gudtラジオボックス項目Data(intI).mstrchkNm2 = strData(14)
+        gudtラジオボックス項目Data(intI).mblnchkNm3Flag = strData(15)
+        gudtラジオボックス項目Data(intI).mintchkNm3_X = strData(16)
+        gudtラジオボックス項目Data(intI).mintchkNm3_Y = strData(17)
+        gudtラジオボックス項目Data(intI).mstrchkNm3 = strData(18)
+        gudtラジオボックス項目Data(intI).mblnchkNm4Flag = strData(19)
+        gudtラジオボックス項目Data(intI).mintchkNm4_X = strData(20)
+        gudtラジオボックス項目Data(intI).mintchkNm4_Y = strData(21)
+        gudtラジオボックス項目Data(intI).mstrchkNm4 = strData(22)
+        gudtラジオボックス項目Data(intI).mblnchkNm5Flag = strData(23)
+        gudtラジオボックス項目Data(intI).mintchkNm5_X = strData(24)
+        gudtラジオボックス項目Data(intI).mintchkNm5_Y = strData(25)
+        gudtラジオボックス項目Data(intI).mstrchkNm5 = strData(26)
+        gudtラジオボックス項目Data(intI).mblnchkNm6Flag = strData(27)
+        gudtラジオボックス項目Data(intI).mintchkNm6_X = strData(28)
+        gudtラジオボックス項目Data(intI).mintchkNm6_Y = strData(29)
+        gudtラジオボックス項目Data(intI).mstrchkNm6 = strData(30)
     End Sub
 
 
@@ -268,24 +266,23 @@ Partial Public Class mFrmBK0713F
         ' conversion, so zero padding is dropped ("0000000099999" becomes 99999, "0000000005"
         ' becomes 5) and a blank or non-numeric value throws. Text fields such as Name,
         ' NoteContents and Memo1 keep their trailing spaces; only the index 16 range is trimmed.
-        Dim intX As Integer = intI
-        gudt項目Data(intX).mstrName = strData(1)
-        gudt項目Data(intX).mintFlag = strData(2)
-        gudt項目Data(intX).mintKey = strData(3)
-        gudt項目Data(intX).mintPosX = strData(4)
-        gudt項目Data(intX).mintPosY = strData(5)
-        gudt項目Data(intX).mintIndex = strData(6)
-        gudt項目Data(intX).mintTabStop = strData(7)
-        gudt項目Data(intX).mintHome = strData(8)
-        gudt項目Data(intX).mintOrder = strData(9)
-        gudt項目Data(intX).mintNoteFlag = strData(10)
-        gudt項目Data(intX).mstrNoteContents = strData(11)
+        gudt項目Data(intI).mstrName = strData(1)
+        gudt項目Data(intI).mintFlag = strData(2)
+        gudt項目Data(intI).mintKey = strData(3)
+        gudt項目Data(intI).mintPosX = strData(4)
+        gudt項目Data(intI).mintPosY = strData(5)
+        gudt項目Data(intI).mintIndex = strData(6)
+        gudt項目Data(intI).mintTabStop = strData(7)
+        gudt項目Data(intI).mintHome = strData(8)
+        gudt項目Data(intI).mintOrder = strData(9)
+        gudt項目Data(intI).mintNoteFlag = strData(10)
+        gudt項目Data(intI).mstrNoteContents = strData(11)
         ' ToTxtFlag is taken from the string only when Flag is 1; any other Flag forces it to 0,
         ' whatever the string holds.
-        If gudt項目Data(intX).mintFlag = 1 Then
-            gudt項目Data(intX).mintToTxtFlag = strData(12)
+        If gudt項目Data(intI).mintFlag = 1 Then
+            gudt項目Data(intI).mintToTxtFlag = strData(12)
         Else
-            gudt項目Data(intX).mintToTxtFlag = 0
+            gudt項目Data(intI).mintToTxtFlag = 0
         End If
 
         ' Only the item at index 16, fed from Xml品番, keeps its range as trimmed text, because its
@@ -293,15 +290,15 @@ Partial Public Class mFrmBK0713F
         ' index, or giving another item such bounds, makes the conversion in the Else branch
         ' throw.
         If intI = 16 Then
-            gudt項目Data(intX).mstrInitFrom = strData(13).Trim
-            gudt項目Data(intX).mstrInitTo = strData(14).Trim
+            gudt項目Data(intI).mstrInitFrom = strData(13).Trim
+            gudt項目Data(intI).mstrInitTo = strData(14).Trim
         Else
-            gudt項目Data(intX).mlngInitFrom = strData(13)
-            gudt項目Data(intX).mlngInitTo = strData(14)
+            gudt項目Data(intI).mlngInitFrom = strData(13)
+            gudt項目Data(intI).mlngInitTo = strData(14)
         End If
-        gudt項目Data(intX).mintNnsMaxByte = strData(15)
-        gudt項目Data(intX).mintCopyFlag = strData(16)
-        gudt項目Data(intX).mstrMemo1 = strData(17)
-        gudt項目Data(intX).mstrMemo2 = strData(18)
+        gudt項目Data(intI).mintNnsMaxByte = strData(15)
+        gudt項目Data(intI).mintCopyFlag = strData(16)
+        gudt項目Data(intI).mstrMemo1 = strData(17)
+        gudt項目Data(intI).mstrMemo2 = strData(18)
     End Sub
 End Class

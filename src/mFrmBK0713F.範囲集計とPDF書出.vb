@@ -1,9 +1,9 @@
 Option Strict Off
 Option Explicit On
 
-Imports System.data
-Imports System.data.OracleClient
-Imports System.windows.forms
+Imports System.Data
+Imports System.Data.OracleClient
+Imports System.Windows.Forms
 
 Partial Public Class mFrmBK0713F
     Inherits System.Windows.Forms.Form
@@ -172,8 +172,6 @@ Partial Public Class mFrmBK0713F
         ' dialog setting above must be set first.
         gobjCommDB.pfcCSV_Write_Main()
 
-        Dim mstrCSV_Write_FileName As String
-        mstrCSV_Write_FileName = gobjCommDB.mstrCSV_Write_File_Name
         ' Each branch puts a numbered message into the key panel and shows it with mode 5. When
         ' FncGET_MSG returns False, the panel keeps whatever message it held before.
         Select Case gobjCommDB.mintCSV_Write_Status

@@ -272,11 +272,11 @@ EXT14:
                     ' gstrHINBANTo as text.
                     .gPara基本(26).blnWhereFlag = True
                     If gudt項目Data(16).mintToTxtFlag = 1 Then
-                        .gstrHINBANFrom = CStr(gFrmプリント範囲.txt品番From.Text)
-                        .gstrHINBANTo = CStr(gFrmプリント範囲.txt品番to.Text)
+                        .gstrHINBANFrom = gFrmプリント範囲.txt品番From.Text
+                        .gstrHINBANTo = gFrmプリント範囲.txt品番to.Text
                     Else
-                        .gstrHINBANFrom = CStr(gFrmプリント範囲.txt品番From.Text)
-                        .gstrHINBANTo = CStr(gFrmプリント範囲.txt品番From.Text)
+                        .gstrHINBANFrom = gFrmプリント範囲.txt品番From.Text
+                        .gstrHINBANTo = gFrmプリント範囲.txt品番From.Text
                     End If
                 End If
             End If

@@ -119,8 +119,7 @@ Public Class mFrmRptPrint
     'プレビュー
     '***************************************************************
     Private Sub Thread1()
-        Dim del As New CreatereportDelegate(AddressOf subCreateRun)
-        Viewer1.Invoke(del)
+        Viewer1.Invoke(New CreatereportDelegate(AddressOf subCreateRun))
     End Sub
     Private Sub subCreateRun()
         Dim rpt As New RptBK0713F_Out

@@ -36,18 +36,17 @@ Public Class 帳票Test
              待つ(Function() Application.OpenForms.OfType(Of mFrmRptPrint)().Any(Function(p) p.Viewer1.Document IsNot Nothing AndAlso p.Viewer1.Document.Pages.Count > 0)),
              画面(Of mFrmRptPrint)(Sub(p)
                                       intPages = p.Viewer1.Document.Pages.Count
-                                      Assert.Equal(intPages, sub帳票の文字())
+                                      Assert.Equal(intPages, fnc帳票の文字())
                                       キー(p.Viewer1, Keys.F1)
                                   End Sub),
              終了())
         Return intPages
     End Function
 
-    Private Function sub帳票の文字() As Integer
+    Private Function fnc帳票の文字() As Integer
         Dim rpt As New RptBK0713F_Out
         Dim str店舗 As String = ""
-        For Each sec As AR.Section In rpt.Sections
-            Dim s As AR.Section = sec
+        For Each s As AR.Section In rpt.Sections
             AddHandler s.Format, Sub()
                                      Dim obj As New 区分 With {.名前 = s.Name}
                                      For Each c As AR.TextControl In s.Controls.OfType(Of AR.TextControl)()

@@ -183,7 +183,6 @@ Namespace DataDynamics.ActiveReports
 
             Do
                 Dim ea As New FetchEventArgs
-                ea.EOF = True
                 RaiseEvent FetchData(Me, ea)
                 If ea.EOF Then Exit Do
 

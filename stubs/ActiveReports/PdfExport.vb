@@ -65,7 +65,6 @@ Namespace DataDynamics.ActiveReports.Export.Pdf
                 For i As Integer = 0 To intPages - 1
                     Dim intPageObj As Integer = 3 + i * 3
                     Dim pg As DataDynamics.ActiveReports.Document.Page = doc.Pages(i)
-                    Dim sngW As Single = pg.Width, sngH As Single = pg.Height
                     Dim bytJpeg() As Byte
                     Dim intPxW, intPxH As Integer
                     Using bmp As Bitmap = pg.ToBitmap(msngDpi)
@@ -74,8 +73,8 @@ Namespace DataDynamics.ActiveReports.Export.Pdf
                         bytJpeg = FncJpeg(bmp)
                     End Using
 
-                    Dim strW As String = FncNum(sngW * 72)
-                    Dim strH As String = FncNum(sngH * 72)
+                    Dim strW As String = FncNum(pg.Width * 72)
+                    Dim strH As String = FncNum(pg.Height * 72)
 
                     subBegin()
                     subWrite(CStr(intPageObj) & " 0 obj" & vbLf &
