@@ -1,5 +1,5 @@
 Imports System.Data.OracleClient
-Imports ActiveReports
+Imports DataDynamics.ActiveReports
 Imports Microsoft.VisualBasic.FileIO
 Imports BK0713F.clsCLASS
 Imports BK0713F.clsBUMON
