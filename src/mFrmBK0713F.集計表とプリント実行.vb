@@ -77,7 +77,7 @@ Partial Public Class mFrmBK0713F
         With gdtbMain
             .Clear()
 
-            dcMyKey(0) = .Columns.Add("TENPO", GetType(Integer))        '//⒑ｺｰﾄﾞ
+            dcMyKey(0) = .Columns.Add("TENPO", GetType(Integer))        '//店ｺｰﾄﾞ
             dcMyKey(1) = .Columns.Add("CD", GetType(Integer))        '//仕入先・部門・メーカー・・商品コード
 
             ' The zero defaults let a row created with only its key columns be summed from zero,
@@ -172,7 +172,7 @@ Partial Public Class mFrmBK0713F
         With gdtbWork
             .Clear()
 
-            dcMyKey(0) = .Columns.Add("TENPO", GetType(Integer))        '//⒑ｺｰﾄﾞ
+            dcMyKey(0) = .Columns.Add("TENPO", GetType(Integer))        '//店ｺｰﾄﾞ
             dcMyKey(1) = .Columns.Add("BUMON", GetType(Integer))        '//部門コード
             dcMyKey(2) = .Columns.Add("MAKER", GetType(Integer))        '//メーカーコード
             ' SYOHN is Long, so a key array used with Find must put a Long in the fourth place.
@@ -266,7 +266,7 @@ Partial Public Class mFrmBK0713F
         With gdtbBumonG
             .Clear()
 
-            dcMyKey(0) = .Columns.Add("TENPO", GetType(Integer))        '//⒑ｺｰﾄﾞ
+            dcMyKey(0) = .Columns.Add("TENPO", GetType(Integer))        '//店ｺｰﾄﾞ
             .Columns("TENPO").DefaultValue = 0
             dcMyKey(1) = .Columns.Add("BUMON", GetType(Integer))        '//部門コード
             .Columns("BUMON").DefaultValue = 0
